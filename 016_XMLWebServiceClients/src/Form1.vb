@@ -1,0 +1,23 @@
+Public Class Form1
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+
+    End Sub
+
+    Dim xws1 As New localhost1.Service1
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        ' Text converts to Double implicitly, so non-numeric text throws here, before the service
+        ' is called.
+        Dim anumber As Double = TextBox1.Text
+        Dim aroot As Double = TextBox2.Text
+        Dim answer As Double = xws1.NthRoot(anumber, aroot)
+        TextBox3.Text = answer.ToString
+    End Sub
+End Class
