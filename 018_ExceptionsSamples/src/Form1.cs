@@ -63,9 +63,9 @@ namespace ExceptionsSamples
             }
         }
         [STAThread()]
-        public static void Main()
+        public static void Main(string[] args)
         {
-            Application.Run(new Form1());
+            Application.Run(args.Length > 0 && args[0] == "Form2" ? (Form)new Form2() : new Form1());
         }
 
         /// <summary>

@@ -1,0 +1,13 @@
+namespace TestNthRootService
+{
+	public partial class Service1
+	{
+		private System.ComponentModel.IContainer components;
+
+		[System.Diagnostics.DebuggerStepThrough()]
+		private void InitializeComponent()
+		{
+			components = new System.ComponentModel.Container();
+		}
+	}
+}
