@@ -5,6 +5,7 @@ using System.Web.Services;
 
 namespace TestNthRootService
 {
+	[WebService(Namespace="http://MyService/XmlWebServices/")]
 	public partial class Service1 : System.Web.Services.WebService
 	{
 		public Service1()

@@ -1,0 +1,1 @@
+<%@ Application Inherits="Page1QSPage2.Global" %>
