@@ -1,0 +1,1 @@
+<%@ WebService Class="TableProcessor.Service1" %>

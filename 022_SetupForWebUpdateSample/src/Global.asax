@@ -1,0 +1,1 @@
+<%@ Application Inherits="SetupForWebUpdateSample.Global" %>

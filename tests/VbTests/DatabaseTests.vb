@@ -1,0 +1,82 @@
+Imports System.Data.SqlClient
+Imports System.Reflection
+Imports System.Web.Services.Protocols
+
+Public Class ValidatorCollectionSampleTests
+
+    Private Const Page = "http://localhost/ValidatorCollectionSample/default.aspx"
+
+    ''' <summary>Asks the SQL Server stand-in directly, as the sa login.</summary>
+    Private Shared Function Scalar(ByVal sql As String) As Object
+        Using connection As New SqlConnection("Data Source=localhost;Initial Catalog=northwind;User ID=sa")
+            connection.Open()
+            Return New SqlCommand(sql, connection).ExecuteScalar()
+        End Using
+    End Function
+
+    Private Shared Function Fresh() As Browser
+        Call New Browser().Get("http://localhost/SetupForWebUpdateSample/WebForm1.aspx").Click("Button1").Click("Button2")
+        Return New Browser().Get(Page)
+    End Function
+
+    <Fact>
+    Public Sub BrowsesInsertsValidRowsAndDeletes()
+        Dim browser = Fresh()
+        Assert.Equal("1", browser.Value("TextBox1"))
+        Assert.Equal("2", browser.Click("cmdNext").Value("TextBox1"))
+        Assert.Equal("3", browser.Click("cmdLast").Value("TextBox1"))
+        Assert.Equal("2", browser.Click("cmdPrevious").Value("TextBox1"))
+        Assert.Equal("1", browser.Click("cmdFirst").Value("TextBox1"))
+
+        browser.Click("cmdInsert", "TextBox2", "Night Owl Express", "TextBox3", "(503) 555-0177")
+        Assert.Equal("4", browser.Value("TextBox1"))
+        Assert.Equal("Night Owl Express", Scalar("SELECT CompanyName FROM ASPNETShippers WHERE ShipperID = 4"))
+
+        browser.Click("cmdDelete")
+        Assert.Equal(0, Scalar("SELECT COUNT(*) FROM ASPNETShippers WHERE ShipperID = 4"))
+        Assert.Equal("1", browser.Value("TextBox1"))
+        Assert.Equal("", browser.Click("cmdClear").Value("TextBox2"))
+    End Sub
+
+    <Fact>
+    Public Sub InvalidRowsStayOutUnlessOnlyThePhoneIsMissing()
+        Dim browser = Fresh()
+        browser.Click("cmdInsert", "TextBox2", "", "TextBox3", "(503) 555-0188")
+        Assert.Contains("CompanyName is required.", browser.Html)
+        browser.Click("cmdInsert", "TextBox2", "Acme Haulage", "TextBox3", "555")
+        Assert.Contains("Phone reads (999) 999-9999.", browser.Html)
+        browser.Click("cmdInsertAnyway", "TextBox2", "Acme Haulage", "TextBox3", "555")
+        browser.Click("cmdInsertAnyway", "TextBox2", "", "TextBox3", "")
+        Assert.Equal(3, Scalar("SELECT COUNT(*) FROM ASPNETShippers"))
+
+        browser.Click("cmdInsertAnyway", "TextBox2", "Acme Haulage", "TextBox3", "")
+        Assert.Equal("4", browser.Value("TextBox1"))
+        Assert.Equal("Acme Haulage", Scalar("SELECT CompanyName FROM ASPNETShippers WHERE ShipperID = 4"))
+    End Sub
+
+End Class
+
+Public Class TableProcessorTests
+
+    <Fact>
+    Public Sub CountsRowsAndListsTheFirstColumn()
+        Dim service As New XMLWebServiceClients.localhost2.Service1()
+        Assert.Equal(3, service.RowCount("northwind", "Shippers"))
+        Assert.Equal("Values in column 1 are: 1, 2, 3, ", service.ColumnValues("northwind", "dbo.Shippers"))
+        Assert.Contains("Invalid object name 'NoSuchTable'.", Assert.Throws(Of SoapException)(
+            Function() service.RowCount("northwind", "NoSuchTable")).Message)
+    End Sub
+
+End Class
+
+Public Class MyADODOTNETSamplesTests
+
+    <Fact>
+    Public Sub MainShowsTheLoginFailure()
+        Dim program = Assembly.Load("MyADODOTNETSamples")
+        ' Mono's SqlException repeats its errors' text in Message, so the box starts with it.
+        Assert.StartsWith("Login failed for user 'sampleuser1'.",
+            Answering(Sub() program.EntryPoint.Invoke(Nothing, Nothing)).Single())
+    End Sub
+
+End Class
