@@ -1,4 +1,4 @@
-<%@ Page Inherits="WebCalculator.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="WebCalculator.WebForm1" %>
 <html>
 <body>
 <form runat="server">

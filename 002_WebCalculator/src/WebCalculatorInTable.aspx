@@ -1,4 +1,4 @@
-<%@ Page Inherits="WebCalculator.WebCalculatorInTable" %>
+<%@ Page AutoEventWireup="false" Inherits="WebCalculator.WebCalculatorInTable" %>
 <html>
 <body>
 <form runat="server">

@@ -1,4 +1,4 @@
-<%@ Page Inherits="QueryStringSample.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="QueryStringSample.WebForm1" %>
 <html>
 <body>
 <form runat="server">

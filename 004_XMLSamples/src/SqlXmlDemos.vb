@@ -6,9 +6,10 @@ Imports System.Data.SqlClient
 Imports System.Data.SqlTypes
 Imports Microsoft.Data.SqlXml
 
-Module SqlXmlDemos
+Module Module1
     Sub Main()
         SQLThroughXMLToHTMLForShippers()
+        Application.Run(New Form1())
     End Sub
 
     Sub SQLTToXML()

@@ -1,4 +1,4 @@
-<%@ Page Inherits="UpdateWithWebForm.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="UpdateWithWebForm.WebForm1" %>
 <html>
 <body>
 <form runat="server">

@@ -1,4 +1,4 @@
-<%@ Page Inherits="ValidatorCollectionSample.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="ValidatorCollectionSample.WebForm1" %>
 <html>
 <body>
 <form runat="server">

@@ -1,4 +1,4 @@
-<%@ Page Inherits="WebCalculatorInTable.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="WebCalculatorInTable.WebForm1" %>
 <html>
 <body>
 <form runat="server">

@@ -1,4 +1,4 @@
-<%@ Page Inherits="Page1QSPage2.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="Page1QSPage2.WebForm1" %>
 <html>
 <body>
 <form runat="server">

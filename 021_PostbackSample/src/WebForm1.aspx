@@ -1,4 +1,4 @@
-<%@ Page Inherits="PostbackSample.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="PostbackSample.WebForm1" %>
 <html>
 <body>
 <form runat="server">

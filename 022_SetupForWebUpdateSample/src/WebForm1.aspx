@@ -1,4 +1,4 @@
-<%@ Page Inherits="SetupForWebUpdateSample.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="SetupForWebUpdateSample.WebForm1" %>
 <html>
 <body>
 <form runat="server">

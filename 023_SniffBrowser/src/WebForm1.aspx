@@ -1,1 +1,1 @@
-<%@ Page Inherits="SniffBrowser.WebForm1" %>
+<%@ Page AutoEventWireup="false" Inherits="SniffBrowser.WebForm1" %>

@@ -67,3 +67,22 @@ namespace CsTests
         }
     }
 }
+
+namespace CsTests
+{
+    public class XMLWebSampleTests
+    {
+        [Fact]
+        public void RequestRenamesTheFirstEmployeeAndWritesTheDiffGram()
+        {
+            SetupForWebUpdateSampleTests.Scalar("UPDATE Employees SET FirstName = 'Nadia' WHERE EmployeeID = 1");
+            new Browser().Get("http://localhost/XMLWebSample/WebForm1.aspx");
+            var diffGram = System.Xml.Linq.XDocument.Load(System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory,
+                "../../../c:/SQL Server Development with VBDotNet/Chapter12/myDiffGram.xml")).Root;
+            System.Xml.Linq.XNamespace diffgr = "urn:schemas-microsoft-com:xml-diffgram-v1";
+            Assert.Equal("Nancie", diffGram.Element("ROOT").Element("Emp").Attribute("FName").Value);
+            Assert.Equal("Nadia", diffGram.Element(diffgr + "before").Element("Emp").Attribute("FName").Value);
+            Assert.Equal("Nancie", SetupForWebUpdateSampleTests.Scalar("SELECT FirstName FROM Employees WHERE EmployeeID = 1"));
+        }
+    }
+}
