@@ -47,7 +47,13 @@ INSERT INTO Products (ProductID, ProductName, SupplierID, CategoryID, QuantityPe
     (3, N'Smoked Paprika', 2, 2, N'6 jars', 22.00, 8, 0, 5, 0),
     (4, N'Cashew Butter', 2, 2, N'12 jars', 31.40, 25, 0, 5, 0),
     (5, N'Rye Crackers', 3, 3, N'24 boxes', 14.20, 0, 30, 10, 1),
-    (6, N'Almond Cake', 3, 3, N'1 cake', 45.00, 6, 0, 2, 0)
+    (6, N'Almond Cake', 3, 3, N'1 cake', 45.00, 6, 0, 2, 0),
+    (7, N'Mango Nectar', 1, 1, N'6 bottles', 18.30, 30, 0, 10, 0),
+    (8, N'Black Garlic Paste', 2, 2, N'4 jars', 38.00, 12, 0, 4, 0),
+    (9, N'Saffron Threads', 2, 2, N'1 gram', 64.90, 5, 5, 2, 0),
+    (10, N'Oat Biscuits', 3, 3, N'10 packs', 11.60, 50, 0, 15, 0),
+    (11, N'Cold Brew Coffee', 1, 1, N'12 bottles', 27.80, 20, 10, 5, 0),
+    (12, N'Walnut Loaf', 3, 3, N'2 loaves', 16.75, 9, 0, 3, 0)
 SET IDENTITY_INSERT Products OFF
 
 SET IDENTITY_INSERT Shippers ON

@@ -80,3 +80,26 @@ Public Class MyADODOTNETSamplesTests
     End Sub
 
 End Class
+
+Public Class SoapFor13Tests
+
+    <Fact>
+    Public Sub ClientCallsTheThreeOperations()
+        Dim endpoint As New XMLWebServiceClients.localhost3.SoapFor13()
+        Dim results = endpoint.Ten_Most_Expensive_Products()
+        Dim products = CType(results(0), DataSet).Tables(0)
+        Assert.Equal(10, products.Rows.Count)
+        Assert.Equal("Saffron Threads", products.Rows(0)("TenMostExpensiveProducts"))
+        Assert.Equal(64.9D, CDec(products.Rows(0)("UnitPrice")))
+        Assert.Equal(0, results(1))
+
+        Dim returnValue = -1
+        Dim categories = endpoint.udpListOfCategoryNamesAsDataset(returnValue).Tables(0)
+        Assert.Equal(0, returnValue)
+        Assert.Equal({"Drinks", "Pantry", "Bakery"}, categories.Rows.Cast(Of DataRow)().Select(Function(r) r("CategoryName")))
+
+        Dim bakery = endpoint.udfProductsInACategoryAsDataset(3).Tables(0)
+        Assert.Equal({"Rye Crackers", "Almond Cake", "Oat Biscuits", "Walnut Loaf"}, bakery.Rows.Cast(Of DataRow)().Select(Function(r) r("ProductName")))
+    End Sub
+
+End Class

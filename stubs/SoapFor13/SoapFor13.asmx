@@ -1,0 +1,1 @@
+<%@ WebService Class="SoapFor13.SoapFor13" %>
