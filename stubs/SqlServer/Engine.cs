@@ -39,7 +39,7 @@ public class Engine
             {
                 foreach (var batch in Parse(sql).Batches)
                     foreach (var statement in batch.Statements)
-                        Run(statement, new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase), output, 0xFD, 1);
+                        Run(statement, new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase), output, 0xFD);
             }
             catch (SqlError error)
             {
@@ -63,19 +63,15 @@ public class Engine
                 {
                     foreach (var p in parameters.Skip(2)) variables[p.Name] = p.Value;
                     foreach (var statement in Parse((string)parameters[0].Value).Batches.SelectMany(b => b.Statements))
-                        Run(statement, variables, output, 0xFF, 1);
+                        Run(statement, variables, output, 0xFF);
                 }
                 else
                 {
                     var procedure = Procedure(name);
-                    for (int i = 0; i < procedure.Parameters.Count; i++)
-                    {
-                        var declared = procedure.Parameters[i].VariableName.Value;
-                        var given = parameters.FirstOrDefault(p => string.Equals(p.Name, declared, StringComparison.OrdinalIgnoreCase));
-                        variables[declared] = given.Name != null ? given.Value : i < parameters.Count && parameters[i].Name == "" ? parameters[i].Value : null;
-                    }
+                    foreach (var declared in procedure.Parameters.Select(p => p.VariableName.Value))
+                        variables[declared] = parameters.FirstOrDefault(p => string.Equals(p.Name, declared, StringComparison.OrdinalIgnoreCase)).Value;
                     foreach (var statement in procedure.StatementList.Statements)
-                        Run(statement, variables, output, 0xFF, 1);
+                        Run(statement, variables, output, 0xFF);
                 }
             }
             catch (SqlError error)
@@ -110,81 +106,55 @@ public class Engine
         return (CreateProcedureStatement)Parse(definition).Batches[0].Statements[0];
     }
 
-    void Run(TSqlStatement statement, Dictionary<string, object> variables, TdsWriter output, byte done, int more)
+    void Run(TSqlStatement statement, Dictionary<string, object> variables, TdsWriter output, byte done)
     {
         switch (statement)
         {
             case SelectStatement select:
-                Query(select, variables, output, done, more);
+                Query(select, variables, output, done);
                 break;
             case InsertStatement or UpdateStatement or DeleteStatement:
-                output.Done(done, more, Execute(Regex.Replace(Sql(statement), @"^DELETE\s+(?!FROM\s)", "DELETE FROM "), variables));
+                output.Done(done, 1, Execute(Regex.Replace(Sql(statement), @"^DELETE\s+(?!FROM\s)", "DELETE FROM "), variables));
                 break;
             case CreateTableStatement create:
                 Execute(CreateTable(create), variables);
-                output.Done(done, more);
+                output.Done(done, 1);
                 break;
             case DropTableStatement drop:
                 foreach (var table in drop.Objects)
-                    if (Scalar("SELECT COUNT(*) FROM sqlite_master WHERE type = 'table' AND name = @name COLLATE NOCASE",
-                            new() { ["@name"] = table.BaseIdentifier.Value }) is 0L)
-                        throw new SqlError(3701, 11, $"Cannot drop the table '{table.BaseIdentifier.Value}', because it does not exist or you do not have permission.");
-                    else
-                        Execute("DROP TABLE [" + table.BaseIdentifier.Value + "]", variables);
-                output.Done(done, more);
+                    Execute("DROP TABLE [" + table.BaseIdentifier.Value + "]", variables);
+                output.Done(done, 1);
                 break;
             case CreateProcedureStatement create:
-                var name = create.ProcedureReference.Name.BaseIdentifier.Value;
-                if (Scalar("SELECT COUNT(*) FROM sys_procedures WHERE name = @name", new() { ["@name"] = name }) is not 0L)
-                    throw new SqlError(2714, 16, $"There is already an object named '{name}' in the database.");
                 Execute("INSERT INTO sys_procedures VALUES (@name, @definition)", new()
                 {
-                    ["@name"] = name,
+                    ["@name"] = create.ProcedureReference.Name.BaseIdentifier.Value,
                     ["@definition"] = string.Concat(create.ScriptTokenStream.Skip(create.FirstTokenIndex)
                         .Take(create.LastTokenIndex - create.FirstTokenIndex + 1).Select(t => t.Text)),
                 });
-                output.Done(done, more);
+                output.Done(done, 1);
                 break;
             case DropProcedureStatement drop:
                 foreach (var procedure in drop.Objects)
-                    if (Execute("DELETE FROM sys_procedures WHERE name = @name", new() { ["@name"] = procedure.BaseIdentifier.Value }) == 0)
-                        throw new SqlError(3701, 11, $"Cannot drop the procedure '{procedure.BaseIdentifier.Value}', because it does not exist or you do not have permission.");
-                output.Done(done, more);
+                    Execute("DELETE FROM sys_procedures WHERE name = @name", new() { ["@name"] = procedure.BaseIdentifier.Value });
+                output.Done(done, 1);
                 break;
             case IfStatement test:
                 var branch = Scalar("SELECT CASE WHEN " + Sql(test.Predicate) + " THEN 1 ELSE 0 END", variables) is 1L
                     ? test.ThenStatement : test.ElseStatement;
-                if (branch != null) Run(branch, variables, output, done, more);
-                break;
-            case BeginEndBlockStatement block:
-                foreach (var inner in block.StatementList.Statements) Run(inner, variables, output, done, more);
+                if (branch != null) Run(branch, variables, output, done);
                 break;
             case SetVariableStatement set:
                 variables[set.Variable.Name] = Scalar("SELECT " + Sql(set.Expression), variables);
                 break;
-            case DeclareVariableStatement declare:
-                foreach (var variable in declare.Declarations)
-                    variables[variable.VariableName.Value] = variable.Value == null ? null : Scalar("SELECT " + Sql(variable.Value), variables);
-                break;
-            case ExecuteStatement execute when execute.ExecuteSpecification.ExecutableEntity is ExecutableProcedureReference call:
-                var called = Procedure(call.ProcedureReference.ProcedureReference.Name.BaseIdentifier.Value);
-                var arguments = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
-                for (int i = 0; i < called.Parameters.Count; i++)
-                {
-                    var given = call.Parameters.FirstOrDefault(p => p.Variable?.Name.Equals(called.Parameters[i].VariableName.Value, StringComparison.OrdinalIgnoreCase) == true)
-                        ?? (i < call.Parameters.Count && call.Parameters[i].Variable == null ? call.Parameters[i] : null);
-                    arguments[called.Parameters[i].VariableName.Value] = given == null ? null : Scalar("SELECT " + Sql(given.ParameterValue), variables);
-                }
-                foreach (var inner in called.StatementList.Statements) Run(inner, arguments, output, 0xFF, 1);
-                break;
-            case SetIdentityInsertStatement or PredicateSetStatement or SetRowCountStatement:
+            case SetIdentityInsertStatement:
                 break;
             default:
                 throw new SqlError(40000, 16, $"The statement {statement.GetType().Name} is not supported by this server.");
         }
     }
 
-    void Query(SelectStatement select, Dictionary<string, object> variables, TdsWriter output, byte done, int more)
+    void Query(SelectStatement select, Dictionary<string, object> variables, TdsWriter output, byte done)
     {
         string limit = "";
         if (select.QueryExpression is QuerySpecification { TopRowFilter: { } top } query)
@@ -205,7 +175,7 @@ public class Engine
             .Select(i => (reader.GetName(i), Type(Declared(reader, i), rows.Select(r => r[i]).FirstOrDefault(v => v is not DBNull)))).ToList();
         output.ColMetadata(columns);
         foreach (var row in rows) output.Row(row, columns);
-        output.Done(done, more, rows.Count);
+        output.Done(done, 1, rows.Count);
     }
 
     /// <summary>The SQL Server type of a result column, from its declared type or else its value.</summary>
@@ -213,7 +183,6 @@ public class Engine
     {
         "int" => WireType.Int,
         "smallint" => WireType.SmallInt,
-        "tinyint" => WireType.TinyInt,
         "bigint" => WireType.BigInt,
         "bit" => WireType.Bit,
         "money" => WireType.Money,
@@ -264,8 +233,7 @@ public class Engine
 
         public override void Visit(FunctionCall call)
         {
-            if (call.FunctionName.Value.Equals("SCOPE_IDENTITY", StringComparison.OrdinalIgnoreCase) ||
-                call.FunctionName.Value.Equals("@@IDENTITY", StringComparison.OrdinalIgnoreCase))
+            if (call.FunctionName.Value.Equals("SCOPE_IDENTITY", StringComparison.OrdinalIgnoreCase))
                 call.FunctionName.Value = "last_insert_rowid";
         }
     }
@@ -282,11 +250,10 @@ public class Engine
                 columns.Add(name + " " + Sql(column.DataType) +
                     (column.Constraints.OfType<NullableConstraintDefinition>().Any(c => !c.Nullable) ? " NOT NULL" : ""));
         }
-        foreach (var key in create.Definition.TableConstraints.OfType<UniqueConstraintDefinition>())
-            if (key.Columns.Count > 1 || create.Definition.ColumnDefinitions.Any(c => c.IdentityOptions == null &&
-                    c.ColumnIdentifier.Value == key.Columns[0].Column.MultiPartIdentifier.Identifiers.Last().Value))
-                columns.Add((key.IsPrimaryKey ? "PRIMARY KEY (" : "UNIQUE (") +
-                    string.Join(", ", key.Columns.Select(c => "[" + c.Column.MultiPartIdentifier.Identifiers.Last().Value + "]")) + ")");
+        var keys = create.Definition.TableConstraints.OfType<UniqueConstraintDefinition>().SelectMany(k => k.Columns)
+            .Select(c => c.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList();
+        if (!create.Definition.ColumnDefinitions.Any(c => c.IdentityOptions != null) && keys.Count > 0)
+            columns.Add("PRIMARY KEY ([" + string.Join("], [", keys) + "])");
         var table = create.SchemaObjectName.BaseIdentifier.Value;
         return $"CREATE TABLE [{table}] ({string.Join(", ", columns)})";
     }
@@ -336,17 +303,6 @@ public class Engine
     {
         var missing = Regex.Match(e.Message, "no such table: (?:main\\.)?([^'\\s]+)");
         if (missing.Success) return new SqlError(208, 16, $"Invalid object name '{missing.Groups[1].Value}'.");
-        var column = Regex.Match(e.Message, "no such column: ([^'\\s]+)");
-        if (column.Success) return new SqlError(207, 16, $"Invalid column name '{column.Groups[1].Value.Split('.').Last()}'.");
-        var exists = Regex.Match(e.Message, "table \\[?(.+?)\\]? already exists");
-        if (exists.Success) return new SqlError(2714, 16, $"There is already an object named '{exists.Groups[1].Value}' in the database.");
-        if (e.Message.Contains("UNIQUE constraint failed"))
-            return new SqlError(2627, 14, "Violation of PRIMARY KEY constraint. Cannot insert duplicate key in object.");
-        if (e.Message.Contains("NOT NULL constraint failed: "))
-        {
-            var parts = e.Message[(e.Message.IndexOf(": ") + 2)..].TrimEnd('\'', '.').Split('.');
-            return new SqlError(515, 16, $"Cannot insert the value NULL into column '{parts.Last()}', table 'northwind.dbo.{parts[0]}'; column does not allow nulls. INSERT fails.");
-        }
         return new SqlError(50000, 16, e.Message);
     }
 }

@@ -1,5 +1,5 @@
 // Stand-in for SQL Server: listens on port 1433 of the loopback addresses and answers SqlClient's
-// TDS (PRELOGIN without encryption, LOGIN7, SQL batches, RPC, attention) from the Engine, which
+// TDS (PRELOGIN without encryption, LOGIN7, SQL batches, RPC) from the Engine, which
 // holds Northwind seeded from northwind.sql at each start.
 using System.Net;
 using System.Net.Sockets;
@@ -50,9 +50,6 @@ void Serve(TcpClient client)
                     break;
                 case 0x03:
                     Rpc(new TdsReader(body), output);
-                    break;
-                case 0x06:
-                    output.Done(0xFD, 0x20);
                     break;
                 default:
                     output.Error(40000, 16, $"Message type {type} is not supported by this server.");

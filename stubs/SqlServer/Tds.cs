@@ -1,16 +1,14 @@
 // Stand-in for SQL Server: the TDS 7.4 messages that SqlClient exchanges with it (MS-TDS):
 // packets, the tokens of the server's answers, and the typed values of RPC parameters.
-using System.Numerics;
 using System.Text;
 
 namespace SqlServer;
 
 /// <summary>A column or parameter type on the wire: its type token and length.</summary>
-public record WireType(byte Token, int Length, byte Precision = 0, byte Scale = 0)
+public record WireType(byte Token, int Length)
 {
-    public const byte IntN = 0x26, BitN = 0x68, FltN = 0x6D, MoneyN = 0x6E, DateTimeN = 0x6F, DecimalN = 0x6A,
-        NumericN = 0x6C, NVarChar = 0xE7, NChar = 0xEF, VarChar = 0xA7, Char = 0xAF, NText = 0x63, Text = 0x23;
-    public static readonly WireType Int = new(IntN, 4), SmallInt = new(IntN, 2), TinyInt = new(IntN, 1), BigInt = new(IntN, 8),
+    public const byte IntN = 0x26, BitN = 0x68, FltN = 0x6D, MoneyN = 0x6E, DateTimeN = 0x6F, NVarChar = 0xE7, NChar = 0xEF;
+    public static readonly WireType Int = new(IntN, 4), SmallInt = new(IntN, 2), BigInt = new(IntN, 8),
         Bit = new(BitN, 1), Float = new(FltN, 8), Money = new(MoneyN, 8), DateTime = new(DateTimeN, 8),
         String = new(NVarChar, 8000), FixedString = new(NChar, 8000);
 }
@@ -159,43 +157,26 @@ public class TdsWriter
     void TypeInfo(WireType type)
     {
         Byte(type.Token);
-        switch (type.Token)
+        if (type.Token is WireType.NVarChar or WireType.NChar)
         {
-            case WireType.NVarChar: case WireType.NChar: case WireType.VarChar: case WireType.Char:
-                UShort(type.Length);
-                Bytes(Collation);
-                break;
-            case WireType.NText: case WireType.Text:
-                Int(type.Length);
-                Bytes(Collation);
-                break;
-            case WireType.DecimalN: case WireType.NumericN:
-                Byte(type.Length); Byte(type.Precision); Byte(type.Scale);
-                break;
-            default:
-                Byte(type.Length);
-                break;
+            UShort(type.Length);
+            Bytes(Collation);
         }
+        else
+            Byte(type.Length);
     }
 
     /// <summary>Writes a value in the wire form of its type; null is written as the type's NULL.</summary>
     void Value(WireType type, object value)
     {
         bool isNull = value == null || value is DBNull;
-        switch (type.Token)
+        if (type.Token is WireType.NVarChar or WireType.NChar)
         {
-            case WireType.NVarChar: case WireType.NChar: case WireType.VarChar: case WireType.Char:
-                if (isNull) { UShort(0xFFFF); return; }
-                var text = type.Token is WireType.VarChar or WireType.Char ? Encoding.Latin1.GetBytes(Convert.ToString(value))
-                    : Encoding.Unicode.GetBytes(Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
-                UShort(text.Length);
-                Bytes(text);
-                return;
-            case WireType.NText: case WireType.Text:
-                if (isNull) { Byte(0); return; }
-                var longText = type.Token == WireType.Text ? Encoding.Latin1.GetBytes(Convert.ToString(value)) : Encoding.Unicode.GetBytes(Convert.ToString(value));
-                Byte(16); Bytes(new byte[16]); Bytes(new byte[8]); Int(longText.Length); Bytes(longText);
-                return;
+            if (isNull) { UShort(0xFFFF); return; }
+            var text = Encoding.Unicode.GetBytes(Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
+            UShort(text.Length);
+            Bytes(text);
+            return;
         }
         if (isNull) { Byte(0); return; }
         Byte(type.Length);
@@ -209,25 +190,17 @@ public class TdsWriter
                 Byte(Convert.ToBoolean(value) ? 1 : 0);
                 break;
             case WireType.FltN:
-                if (type.Length == 4) Int(BitConverter.SingleToInt32Bits(Convert.ToSingle(value)));
-                else Long(BitConverter.DoubleToInt64Bits(Convert.ToDouble(value)));
+                Long(BitConverter.DoubleToInt64Bits(Convert.ToDouble(value)));
                 break;
             case WireType.MoneyN:
                 long money = (long)Math.Round(Convert.ToDecimal(value) * 10000);
-                if (type.Length == 4) Int((int)money);
-                else { Int((int)(money >> 32)); Int((int)money); }
+                Int((int)(money >> 32));
+                Int((int)money);
                 break;
             case WireType.DateTimeN:
-                var date = value is DateTime d ? d : System.DateTime.Parse(Convert.ToString(value), System.Globalization.CultureInfo.InvariantCulture);
-                var time = date - new DateTime(1900, 1, 1);
-                Int((int)Math.Floor(time.TotalDays));
+                var date = value is DateTime d ? d : DateTime.Parse(Convert.ToString(value), System.Globalization.CultureInfo.InvariantCulture);
+                Int((int)Math.Floor((date - new DateTime(1900, 1, 1)).TotalDays));
                 Int((int)Math.Round(date.TimeOfDay.TotalMilliseconds * 0.3));
-                break;
-            case WireType.DecimalN: case WireType.NumericN:
-                var scaled = new BigInteger(Math.Round(Convert.ToDecimal(value) * (decimal)Math.Pow(10, type.Scale)));
-                Byte(scaled.Sign < 0 ? 0 : 1);
-                var magnitude = BigInteger.Abs(scaled).ToByteArray();
-                for (int i = 0; i < type.Length - 1; i++) Byte(i < magnitude.Length ? magnitude[i] : 0);
                 break;
         }
     }
@@ -249,87 +222,42 @@ public class TdsReader(byte[] data, int position = 0)
     /// <summary>Skips ALL_HEADERS, which starts SQL batch and RPC messages.</summary>
     public void SkipHeaders() => Position += BitConverter.ToInt32(data, Position);
 
+    /// <summary>A parameter's type: the nullable fixed types and NVARCHAR/NCHAR, which SqlClient sends.</summary>
     public WireType TypeInfo()
     {
         byte token = Byte();
-        switch (token)
-        {
-            case 0x38: return WireType.Int;
-            case 0x34: return WireType.SmallInt;
-            case 0x30: return WireType.TinyInt;
-            case 0x7F: return WireType.BigInt;
-            case 0x32: return WireType.Bit;
-            case 0x3E: return WireType.Float;
-            case 0x3C: return WireType.Money;
-            case 0x3D: return WireType.DateTime;
-            case WireType.NVarChar: case WireType.NChar: case WireType.VarChar: case WireType.Char: case 0xA5: case 0xAD:
-                int length = UShort();
-                if (token is not (0xA5 or 0xAD)) Bytes(5);
-                return new WireType(token, length);
-            case WireType.NText: case WireType.Text: case 0x22:
-                int longLength = Int();
-                if (token != 0x22) Bytes(5);
-                return new WireType(token, longLength);
-            case WireType.DecimalN: case WireType.NumericN:
-                return new WireType(token, Byte(), Byte(), Byte());
-            default:
-                return new WireType(token, Byte());
-        }
+        if (token is not (WireType.NVarChar or WireType.NChar)) return new WireType(token, Byte());
+        var type = new WireType(token, UShort());
+        Bytes(5);
+        return type;
     }
 
     public object Value(WireType type)
     {
-        switch (type.Token)
+        if (type.Token is WireType.NVarChar or WireType.NChar)
         {
-            case WireType.NVarChar: case WireType.NChar: case WireType.VarChar: case WireType.Char: case 0xA5: case 0xAD:
-                byte[] bytes;
-                if (type.Length == 0xFFFF)
-                {
-                    if (Long() == -1) return DBNull.Value;
-                    var chunks = new MemoryStream();
-                    for (int size; (size = Int()) != 0;) chunks.Write(Bytes(size));
-                    bytes = chunks.ToArray();
-                }
-                else
-                {
-                    int size = UShort();
-                    if (size == 0xFFFF) return DBNull.Value;
-                    bytes = Bytes(size);
-                }
-                return Text(type, bytes);
-            case WireType.NText: case WireType.Text: case 0x22:
-                int textSize = Int();
-                return textSize == -1 ? DBNull.Value : Text(type, Bytes(textSize));
+            if (type.Length != 0xFFFF)
+            {
+                int size = UShort();
+                return size == 0xFFFF ? DBNull.Value : Encoding.Unicode.GetString(Bytes(size));
+            }
+            if (Long() == -1) return DBNull.Value;
+            var chunks = new MemoryStream();
+            for (int size; (size = Int()) != 0;) chunks.Write(Bytes(size));
+            return Encoding.Unicode.GetString(chunks.ToArray());
         }
-        int fixedSize = type.Token is 0x38 or 0x34 or 0x30 or 0x7F or 0x32 or 0x3E or 0x3C or 0x3D ? type.Length : Byte();
-        if (fixedSize == 0) return DBNull.Value;
-        var value = new TdsReader(Bytes(fixedSize));
-        switch (type.Token)
+        int length = Byte();
+        if (length == 0) return DBNull.Value;
+        var value = new TdsReader(Bytes(length));
+        return type.Token switch
         {
-            case 0x38: case 0x34: case 0x30: case 0x7F: case WireType.IntN:
-                return fixedSize switch { 1 => (long)value.Byte(), 2 => (long)(short)value.UShort(), 4 => (long)value.Int(), _ => value.Long() };
-            case 0x32: case WireType.BitN:
-                return value.Byte() != 0;
-            case 0x3E: case WireType.FltN:
-                return fixedSize == 4 ? BitConverter.Int32BitsToSingle(value.Int()) : BitConverter.Int64BitsToDouble(value.Long());
-            case 0x3C: case WireType.MoneyN:
-                return fixedSize == 4 ? value.Int() / 10000m : ((long)value.Int() << 32 | (uint)value.Int()) / 10000m;
-            case 0x3D: case WireType.DateTimeN:
-                return fixedSize == 4 ? new DateTime(1900, 1, 1).AddDays(value.UShort()).AddMinutes(value.UShort())
-                    : new DateTime(1900, 1, 1).AddDays(value.Int()).AddMilliseconds(Math.Round((uint)value.Int() / 0.3));
-            case WireType.DecimalN: case WireType.NumericN:
-                int sign = value.Byte();
-                var magnitude = new BigInteger(value.Bytes(fixedSize - 1), isUnsigned: true);
-                return (decimal)magnitude / (decimal)Math.Pow(10, type.Scale) * (sign == 0 ? -1 : 1);
-            default:
-                throw new NotSupportedException($"Parameter type 0x{type.Token:X2} is not supported.");
-        }
+            WireType.IntN => length switch { 1 => (long)value.Byte(), 2 => (long)(short)value.UShort(), 4 => (long)value.Int(), _ => value.Long() },
+            WireType.BitN => value.Byte() != 0,
+            WireType.FltN => length == 4 ? BitConverter.Int32BitsToSingle(value.Int()) : BitConverter.Int64BitsToDouble(value.Long()),
+            WireType.MoneyN => length == 4 ? value.Int() / 10000m : ((long)value.Int() << 32 | (uint)value.Int()) / 10000m,
+            WireType.DateTimeN => length == 4 ? new DateTime(1900, 1, 1).AddDays(value.UShort()).AddMinutes(value.UShort())
+                : new DateTime(1900, 1, 1).AddDays(value.Int()).AddMilliseconds(Math.Round((uint)value.Int() / 0.3)),
+            _ => throw new SqlError(8016, 16, $"The parameter type 0x{type.Token:X2} is not supported by this server."),
+        };
     }
-
-    static object Text(WireType type, byte[] bytes) => type.Token switch
-    {
-        WireType.NVarChar or WireType.NChar or WireType.NText => Encoding.Unicode.GetString(bytes),
-        WireType.VarChar or WireType.Char or WireType.Text => Encoding.Latin1.GetString(bytes),
-        _ => bytes,
-    };
 }
