@@ -18,7 +18,7 @@ using System.Xml.Xsl;
 
 namespace Microsoft.Data.SqlXml
 {
-    public enum SqlXmlCommandType { Sql, XPath, Template, TemplateFile, UpdateGram, DiffGram }
+    public enum SqlXmlCommandType { Sql, XPath, Template }
 
     public class SqlXmlParameter
     {
