@@ -5,7 +5,6 @@
 // sql:field annotations say which table and columns fill it.
 using System;
 using System.Collections.Generic;
-using System.Data;
 using System.Data.Common;
 using System.Data.SqlClient;
 using System.Globalization;

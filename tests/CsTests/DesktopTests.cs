@@ -35,8 +35,7 @@ namespace CsTests
             {
                 form.Show();
                 var noTry = (Button)form.Controls["Button2"];
-                System.Collections.Generic.List<string> boxes = null;
-                Assert.Throws<System.OverflowException>(() => boxes = MessageBoxes.Answering(noTry.PerformClick));
+                Assert.Throws<System.OverflowException>(() => MessageBoxes.Answering(noTry.PerformClick));
                 Assert.True(((RadioButton)form.Controls["RadioButton2"]).Checked);
 
                 ((RadioButton)form.Controls["RadioButton3"]).Checked = true;
