@@ -19,8 +19,7 @@ Public Class Form1
     Private Sub btnWriter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnWriter.Click
 
 
-        Dim connString As String = "User ID=sa;password=password;" & _
-                                "Initial Catalog=Northwind;Data Source=localhost"
+        Dim connString As String = ConfigurationManager.ConnectionStrings("NorthwindOnLocalhost").ConnectionString
         ' Create a new data adapter based on the specified query.
         Dim customerCMD As String = "Select * From Customers"
         Dim northwindConn As New SqlConnection(connString)
@@ -62,8 +61,7 @@ Public Class Form1
     End Sub
 
     Private Sub btnFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFile.Click
-        Dim connString As String = "User ID=sa;password=sa;" & _
-                                "Initial Catalog=Northwind;Data Source=mySQLServer"
+        Dim connString As String = ConfigurationManager.ConnectionStrings("NorthwindOnMySQLServer").ConnectionString
         ' Create a new data adapter based on the specified query.
         Dim customerCMD As String = "Select * From Customers"
         Dim northwindConn As New SqlConnection(connString)
@@ -98,8 +96,11 @@ Public Class Form1
         myCommand.CommandText = "SELECT * FROM Shippers FOR XML AUTO"
         Dim oFile As FileStream
         oFile = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\myShippers.xml", FileMode.Create)
-        myCommand.ExecuteToStream(oFile)
-        oFile.Close()
+        Try
+            myCommand.ExecuteToStream(oFile)
+        Finally
+            oFile.Close()
+        End Try
         MsgBox("Save complete")
 
     End Sub
@@ -117,7 +118,11 @@ Public Class Form1
         Dim xmlDoc As XmlDocument
         xmlDoc = New XmlDocument
 
-        xmlDoc.Load(xr)
+        Try
+            xmlDoc.Load(xr)
+        Finally
+            xr.Close()
+        End Try
 
         Dim nodeList As XmlNodeList
         ' Row elements take the table name and the columns become attributes, so the path reads

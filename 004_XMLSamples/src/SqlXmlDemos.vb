@@ -28,8 +28,11 @@ Module Module1
         strFileName = "c:\SQL Server Development with VBDotNet\Chapter12\myShippersFromFORXML.xml"
         ' FileMode.Create overwrites any existing file. The folder must already exist.
         myFileStream = New FileStream(strFileName, FileMode.Create)
-        mySQLXMLCmd.ExecuteToStream(myFileStream)
-        myFileStream.Close()
+        Try
+            mySQLXMLCmd.ExecuteToStream(myFileStream)
+        Finally
+            myFileStream.Close()
+        End Try
     End Sub
 
     Sub SQLThroughXMLToHTMLForShippers()
@@ -48,8 +51,11 @@ Module Module1
         ' returns XML formatted through the schema
         strFileName = "c:\SQL Server Development with VBDotNet\Chapter12\myShippersFROMANNOTATEDSCHEMA.xml"
         myFileStream = New FileStream(strFileName, FileMode.Create)
-        mySQLXMLCmd.ExecuteToStream(myFileStream)
-        myFileStream.Close()
+        Try
+            mySQLXMLCmd.ExecuteToStream(myFileStream)
+        Finally
+            myFileStream.Close()
+        End Try
 
     End Sub
 
@@ -68,8 +74,11 @@ Module Module1
 
         strFileName = "c:\SQL Server Development with VBDotNet\Chapter12\myShippers.xml"
         myFileStream = New FileStream(strFileName, FileMode.Create)
-        mySQLXMLCmd.ExecuteToStream(myFileStream)
-        myFileStream.Close()
+        Try
+            mySQLXMLCmd.ExecuteToStream(myFileStream)
+        Finally
+            myFileStream.Close()
+        End Try
     End Sub
 
     Sub InspectObjectModel()
@@ -254,16 +263,19 @@ Module Module1
         Dim myAdapter As SqlDataAdapter
         Dim ds As New DataSet("CustomerOrders")
 
-        ' fill the three tables, one query at a time
-        myAdapter = New SqlDataAdapter("SELECT CustomerID, CompanyName, ContactName, Phone FROM Customers", myConnection)
-        myAdapter.Fill(ds, "Customers")
-        ' Reusing the same SelectCommand with new text adds one more table per Fill, named by the
-        ' second argument.
-        myAdapter.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM Orders"
-        myAdapter.Fill(ds, "Orders")
-        myAdapter.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
-        myAdapter.Fill(ds, "OrderDetails")
-        myConnection.Close()
+        Try
+            ' fill the three tables, one query at a time
+            myAdapter = New SqlDataAdapter("SELECT CustomerID, CompanyName, ContactName, Phone FROM Customers", myConnection)
+            myAdapter.Fill(ds, "Customers")
+            ' Reusing the same SelectCommand with new text adds one more table per Fill, named by the
+            ' second argument.
+            myAdapter.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM Orders"
+            myAdapter.Fill(ds, "Orders")
+            myAdapter.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
+            myAdapter.Fill(ds, "OrderDetails")
+        Finally
+            myConnection.Close()
+        End Try
 
         ' nest the tables so the XML comes out as Customers/Orders/OrderDetails
         ds.Relations.Add("CustOrders", ds.Tables("Customers").Columns("CustomerID"), _
@@ -516,8 +528,11 @@ Module Module1
 
         strFileName = "c:\SQL Server Development with VBDotNet\Chapter12\UnFormattedEmployees.xml"
         myFileStream = New FileStream(strFileName, FileMode.Create)
-        mySQLXMLCmd.ExecuteToStream(myFileStream)
-        myFileStream.Close()
+        Try
+            mySQLXMLCmd.ExecuteToStream(myFileStream)
+        Finally
+            myFileStream.Close()
+        End Try
 
         ' specify the XSLT. XslPath property can be any valid relative or full path&file name
         ' to an XSLT file.
@@ -536,6 +551,7 @@ Module Module1
         ' StreamWriter writes UTF-8 by default, and closing it at the end also closes fs.
         Dim sw2 As StreamWriter = New StreamWriter(CType(fs, Stream))
         xmlText = sr.ReadToEnd()
+        sr.Close()
         sw2.Write(xmlText)
         sw2.Close()
     End Sub

@@ -22,8 +22,11 @@ Public Shared Sub SaveSQLXMLOutputToDiskAsFORXML()
 
     Dim fs As FileStream
     fs = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\myShippersFromFORXML.xml", FileMode.Create)
-    cmd.ExecuteToStream(fs)
-    fs.Close()
+    Try
+        cmd.ExecuteToStream(fs)
+    Finally
+        fs.Close()
+    End Try
 End Sub
 Public Shared Sub SaveSQLXMLOutputToDiskTemplate()
     Dim config As String
@@ -40,8 +43,11 @@ Public Shared Sub SaveSQLXMLOutputToDiskTemplate()
 
     Dim fs As FileStream
     fs = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\myShippersFROMANNOTATEDSCHEMA.xml", FileMode.Create)
-    cmd.ExecuteToStream(fs)
-    fs.Close()
+    Try
+        cmd.ExecuteToStream(fs)
+    Finally
+        fs.Close()
+    End Try
 End Sub
 Public Shared Sub SaveSQLXMLOutputToDisk()
     Dim config As String
@@ -56,8 +62,11 @@ Public Shared Sub SaveSQLXMLOutputToDisk()
 
     Dim fs As FileStream
     fs = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\myShippers.xml", FileMode.Create)
-    cmd.ExecuteToStream(fs)
-    fs.Close()
+    Try
+        cmd.ExecuteToStream(fs)
+    Finally
+        fs.Close()
+    End Try
 End Sub
 Public Shared Sub SQLXMLAttributeOutput()
     Dim config As String
@@ -202,24 +211,25 @@ nwindConn.Open()
 Dim custDA As SqlDataAdapter
 Dim customerOrdersDS As DataSet
 customerOrdersDS = New DataSet("CustomerOrders")
+Try
+    ' Add Customers table to the DataSet.
+    custDA = New SqlDataAdapter("SELECT CustomerID, CompanyName, " & _
+        "ContactName, Phone FROM Customers", nwindConn)
+    ' The table names given to Fill become the element names that the XPath queries match.
+    custDA.Fill(customerOrdersDS, "Customers")
  
-' Add Customers table to the DataSet.
-custDA = New SqlDataAdapter("SELECT CustomerID, CompanyName, " & _
-    "ContactName, Phone FROM Customers", nwindConn)
-' The table names given to Fill become the element names that the XPath queries match.
-custDA.Fill(customerOrdersDS, "Customers")
+    ' Add the Orders table to the DataSet.
+    custDA.SelectCommand.CommandText = "SELECT OrderID, OrderDate, " & _
+        "CustomerID FROM Orders"
+    custDA.Fill(customerOrdersDS, "Orders")
  
-' Add the Orders table to the DataSet.
-custDA.SelectCommand.CommandText = "SELECT OrderID, OrderDate, " & _
-    "CustomerID FROM Orders"
-custDA.Fill(customerOrdersDS, "Orders")
- 
-' Add the Order Details table to the DataSet.
-custDA.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
-custDA.Fill(customerOrdersDS, "OrderDetails")
- 
-' We can now close the Connection object.
-nwindConn.Close()
+    ' Add the Order Details table to the DataSet.
+    custDA.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
+    custDA.Fill(customerOrdersDS, "OrderDetails")
+Finally
+    ' We can now close the Connection object.
+    nwindConn.Close()
+End Try
  
 'So the Orders don't look flat, add a relation to cause nesting
 customerOrdersDS.Relations.Add("CustOrders", customerOrdersDS.Tables("Customers").Columns("CustomerID"), customerOrdersDS.Tables("Orders").Columns("CustomerID")).Nested = True
@@ -399,18 +409,22 @@ Dim fs As FileStream
 fs = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\UnFormattedEmployees.xml", FileMode.Create)
 ' This run comes before XslPath is set, so it saves untransformed XML. The later ExecuteStream
 ' reruns the query and applies the stylesheet.
-cmd.ExecuteToStream(fs)
-fs.Close()
+Try
+    cmd.ExecuteToStream(fs)
+Finally
+    fs.Close()
+End Try
 cmd.XslPath = "..\MyXSL.xslt"
 Dim s As StreamReader
 Dim stmXml As Stream
 stmXml = cmd.ExecuteStream()
 s = New StreamReader(stmXml)
-fsOut = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", FileMode.OpenOrCreate)
+fsOut = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", FileMode.Create)
 Dim fromxslt As String
 Dim writer As StreamWriter
 writer = New StreamWriter(fsOut)
 fromxslt = s.ReadToEnd()
+s.Close()
 writer.Write(fromxslt)
 writer.Close()
 End Sub

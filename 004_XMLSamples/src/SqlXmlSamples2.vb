@@ -21,8 +21,11 @@ Module SqlXmlSamples2
         Dim oStream As FileStream = _
            New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\myShippersFromFORXML.xml", FileMode.Create)
 
-        cmd.ExecuteToStream(oStream)
-        oStream.Close()
+        Try
+            cmd.ExecuteToStream(oStream)
+        Finally
+            oStream.Close()
+        End Try
     End Sub
     Sub SQLThroughXSLTToSavedHTML()
         Dim strConn As String = "Provider=SQLOLEDB;Server=(local);database=Northwind;Integrated Security=SSPI"
@@ -35,8 +38,11 @@ Module SqlXmlSamples2
         Dim oStream As FileStream = _
             New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\myShippersFROMANNOTATEDSCHEMA.xml", FileMode.Create)
 
-        cmd.ExecuteToStream(oStream)
-        oStream.Close()
+        Try
+            cmd.ExecuteToStream(oStream)
+        Finally
+            oStream.Close()
+        End Try
     End Sub
 
     Sub SavingXMLToFile()
@@ -52,8 +58,11 @@ Module SqlXmlSamples2
         ' if not using Schema=<MyRootTag>...
         Dim oStream As FileStream = _
             New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\myShippers.xml", FileMode.Create)
-        cmd.ExecuteToStream(oStream)
-        oStream.Close()
+        Try
+            cmd.ExecuteToStream(oStream)
+        Finally
+            oStream.Close()
+        End Try
 
     End Sub
     Sub SelectNodesInXML()
@@ -197,35 +206,37 @@ Module SqlXmlSamples2
                       "SELECT CustomerID, CompanyName, ContactName, Phone FROM " & _
                       "Customers", myConnection)
 
-        ' Use the Data Adapter object to add the Customers
-        ' table to the DataSet object.  This is also the
-        ' place that the data is transferred into the
-        ' DataSet Object.
-        myCustomersDA.Fill(myDS, "Customers")
+        Try
+            ' Use the Data Adapter object to add the Customers
+            ' table to the DataSet object.  This is also the
+            ' place that the data is transferred into the
+            ' DataSet Object.
+            myCustomersDA.Fill(myDS, "Customers")
 
-        ' Now fill the Orders table.  Notice that you must 
-        ' change the SelectCommand.CommandText property
-        ' to reflect the SQL command you want to perform.
-        ' Then you tell the FILL method to perform it.
-        myCustomersDA.SelectCommand.CommandText = _
-                 "SELECT OrderID, OrderDate, CustomerID FROM " & _
-                 "Orders"
-        ' The same adapter and open connection are reused; only CommandText changes, and each
-        ' Fill creates the table under the given name.
-        myCustomersDA.Fill(myDS, "Orders")
+            ' Now fill the Orders table.  Notice that you must 
+            ' change the SelectCommand.CommandText property
+            ' to reflect the SQL command you want to perform.
+            ' Then you tell the FILL method to perform it.
+            myCustomersDA.SelectCommand.CommandText = _
+                     "SELECT OrderID, OrderDate, CustomerID FROM " & _
+                     "Orders"
+            ' The same adapter and open connection are reused; only CommandText changes, and each
+            ' Fill creates the table under the given name.
+            myCustomersDA.Fill(myDS, "Orders")
 
-        ' Fill the OrderDetails table with data from the
-        ' "Order Details" table in the Northwind database.
-        myCustomersDA.SelectCommand.CommandText = _
-                "SELECT * FROM [Order Details]"
-        ' All three tables must be filled before the relations are added, because each
-        ' relation looks up its columns by table name.
-        myCustomersDA.Fill(myDS, "OrderDetails")
-
-        ' Now that all the data's been added to the DataSet
-        ' object, close the connection.
-        ' Close the database connection.
-        myConnection.Close()
+            ' Fill the OrderDetails table with data from the
+            ' "Order Details" table in the Northwind database.
+            myCustomersDA.SelectCommand.CommandText = _
+                    "SELECT * FROM [Order Details]"
+            ' All three tables must be filled before the relations are added, because each
+            ' relation looks up its columns by table name.
+            myCustomersDA.Fill(myDS, "OrderDetails")
+        Finally
+            ' Now that all the data's been added to the DataSet
+            ' object, close the connection.
+            ' Close the database connection.
+            myConnection.Close()
+        End Try
 
         ' Now set up the relations which will add the 
         ' links between the tables using the Primary and
@@ -443,8 +454,11 @@ Module SqlXmlSamples2
         cmd.CommandType = SqlXmlCommandType.Sql
         cmd.RootTag = "MyRoot"
         Dim oStream As FileStream = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\UnFormattedEmployees.xml", FileMode.Create)
-        cmd.ExecuteToStream(oStream)
-        oStream.Close()
+        Try
+            cmd.ExecuteToStream(oStream)
+        Finally
+            oStream.Close()
+        End Try
         ' The command runs a second time after XslPath is set. The earlier file holds the raw
         ' XML, and this stream holds the transformed output.
         cmd.XslPath = "..\MyXSL.xslt"
@@ -452,9 +466,10 @@ Module SqlXmlSamples2
         Dim oStrmRdr As StreamReader
         stream = cmd.ExecuteStream()
         oStrmRdr = New StreamReader(stream)
-        Dim oStrmWriter = New StreamWriter(New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", FileMode.OpenOrCreate))
+        Dim oStrmWriter = New StreamWriter(New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", FileMode.Create))
         Dim strXml As String
         strXml = oStrmRdr.ReadToEnd()
+        oStrmRdr.Close()
         oStrmWriter.Write(strXml)
         oStrmWriter.Close()
     End Sub

@@ -28,18 +28,21 @@ Friend NotInheritable Class SqlXmlSamples3
         ' as XML or wrapped in an XmlDataDocument.
         Dim dst As New DataSet("CustomerOrders")
 
-        DAT = New SqlDataAdapter("SELECT CustomerID, CompanyName, " _
-                & "ContactName, Phone FROM Customers", cnNW)
-        DAT.Fill(dst, "Customers")
-        DAT.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM " _
-                    & "Orders"
-        DAT.Fill(dst, "Orders")
-        DAT.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
-        DAT.Fill(dst, "OrderDetails")
+        Try
+            DAT = New SqlDataAdapter("SELECT CustomerID, CompanyName, " _
+                    & "ContactName, Phone FROM Customers", cnNW)
+            DAT.Fill(dst, "Customers")
+            DAT.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM " _
+                        & "Orders"
+            DAT.Fill(dst, "Orders")
+            DAT.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
+            DAT.Fill(dst, "OrderDetails")
 
-        ' The relations below work on the rows already in memory, so the connection can close
-        ' first.
-        cnNW.Close()
+        Finally
+            ' The relations below work on the rows already in memory, so the connection can close
+            ' first.
+            cnNW.Close()
+        End Try
 
         ' CUSTOMERS/ORDERS relation
         dst.Relations.Add("CustOrders", _
@@ -87,8 +90,11 @@ Friend NotInheritable Class SqlXmlSamples3
         ' FileMode.Create overwrites any existing file of that name.
         strmXML = New FileStream("c:\SQL Server Development with VBDotNet" & _
             "\Chapter12\myShippersFromFORXML.xml", FileMode.Create)
-        cmdForXML.ExecuteToStream(strmXML)
-        strmXML.Close()
+        Try
+            cmdForXML.ExecuteToStream(strmXML)
+        Finally
+            strmXML.Close()
+        End Try
 
     End Sub
 
@@ -107,8 +113,11 @@ Friend NotInheritable Class SqlXmlSamples3
         Dim strmSchemaMapping As FileStream
         strmSchemaMapping = New FileStream("c:\SQL Server Development with VBDotNet" &
             "\Chapter12\myShippersFROMANNOTATEDSCHEMA.xml", FileMode.Create)
-        cmdSchemaMapping.ExecuteToStream(strmSchemaMapping)
-        strmSchemaMapping.Close()
+        Try
+            cmdSchemaMapping.ExecuteToStream(strmSchemaMapping)
+        Finally
+            strmSchemaMapping.Close()
+        End Try
     End Sub
 
     'Listing 4
@@ -125,8 +134,11 @@ Friend NotInheritable Class SqlXmlSamples3
         Dim strmSchemaMapping As FileStream
         strmSchemaMapping = New FileStream("c:\SQL Server Development with VBDotNet" &
             "\Chapter12\myShippers.xml", FileMode.Create)
-        cmdSchemaMapping.ExecuteToStream(strmSchemaMapping)
-        strmSchemaMapping.Close()
+        Try
+            cmdSchemaMapping.ExecuteToStream(strmSchemaMapping)
+        Finally
+            strmSchemaMapping.Close()
+        End Try
     End Sub
 
     'Listing 5
@@ -449,8 +461,11 @@ Friend NotInheritable Class SqlXmlSamples3
         Dim fsXML As FileStream
         fsXML = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\UnFormattedEmployees." &
             "xml", FileMode.Create)
-        cmdxml.ExecuteToStream(fsXML)
-        fsXML.Close()
+        Try
+            cmdxml.ExecuteToStream(fsXML)
+        Finally
+            fsXML.Close()
+        End Try
         ' XslPath is set after the first execution. So UnFormattedEmployees.xml gets the raw
         ' XML, and only the second ExecuteStream is transformed.
         cmdxml.XslPath = "..\MyXSL.xslt"
@@ -458,10 +473,11 @@ Friend NotInheritable Class SqlXmlSamples3
         Dim strmXML As Stream = cmdxml.ExecuteStream()
         srXML = New StreamReader(strmXML)
         Dim fsHTML As FileStream
-        fsHTML = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", FileMode.OpenOrCreate)
+        fsHTML = New FileStream("c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", FileMode.Create)
         Dim swHTML As New StreamWriter(fsHTML)
         Dim strHTML As String
         strHTML = srXML.ReadToEnd
+        srXML.Close()
         swHTML.Write(strHTML)
         swHTML.Close()
     End Sub

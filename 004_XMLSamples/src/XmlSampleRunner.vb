@@ -27,8 +27,11 @@ Friend NotInheritable Class XmlSampleRunner
         ("c:\SQL Server Development with VBDotNet\Chapter12\myShippersFromFORXML.xml", _
         IO.FileMode.Create)
         ' FileMode.Create overwrites any existing file at this path.
-        xcmd.ExecuteToStream(fsShippers)
-        fsShippers.Close()
+        Try
+            xcmd.ExecuteToStream(fsShippers)
+        Finally
+            fsShippers.Close()
+        End Try
     End Sub
 
     Public Shared Sub ShippersThroughAnnotatedSchemaToFile()
@@ -44,8 +47,11 @@ Friend NotInheritable Class XmlSampleRunner
         System.IO.FileStream _
         ("c:\SQL Server Development with VBDotNet\Chapter12\myShippersFROMANNOTATEDSCHEMA.xml", _
         IO.FileMode.Create)
-        xcmd.ExecuteToStream(fsShippers)
-        fsShippers.Close()
+        Try
+            xcmd.ExecuteToStream(fsShippers)
+        Finally
+            fsShippers.Close()
+        End Try
     End Sub
 
     Public Shared Sub ShippersThroughXmlSchemaToFile()
@@ -61,8 +67,11 @@ Friend NotInheritable Class XmlSampleRunner
         System.IO.FileStream _
         ("c:\SQL Server Development with VBDotNet\Chapter12\myShippers.xml", _
         IO.FileMode.Create)
-        xcmd.ExecuteToStream(fsShippers)
-        fsShippers.Close()
+        Try
+            xcmd.ExecuteToStream(fsShippers)
+        Finally
+            fsShippers.Close()
+        End Try
     End Sub
 
     Public Shared Sub DiscontinuedProductsThroughXPath()
@@ -202,21 +211,23 @@ Friend NotInheritable Class XmlSampleRunner
         cn.Open()
         ds = New DataSet("CustomerOrders")
 
-        'Fill a Customers table
-        CustomerAdapter = New SqlDataAdapter("SELECT CustomerID, CompanyName, ContactName, " & _
-                                             "Phone FROM Customers", cn)
-        CustomerAdapter.Fill(ds, "Customers")
+        Try
+            'Fill a Customers table
+            CustomerAdapter = New SqlDataAdapter("SELECT CustomerID, CompanyName, ContactName, " & _
+                                                 "Phone FROM Customers", cn)
+            CustomerAdapter.Fill(ds, "Customers")
 
-        'Fill an Orders table
-        CustomerAdapter.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM " & _
-                                                    "Orders"
-        CustomerAdapter.Fill(ds, "Orders")
+            'Fill an Orders table
+            CustomerAdapter.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM " & _
+                                                        "Orders"
+            CustomerAdapter.Fill(ds, "Orders")
 
-        'Fill an Order Details table
-        CustomerAdapter.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
-        CustomerAdapter.Fill(ds, "OrderDetails")
-
-        cn.Close()
+            'Fill an Order Details table
+            CustomerAdapter.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
+            CustomerAdapter.Fill(ds, "OrderDetails")
+        Finally
+            cn.Close()
+        End Try
 
         'Define the relationships
         Dim r1 As DataRelation
@@ -476,8 +487,11 @@ Friend NotInheritable Class XmlSampleRunner
           New System.IO.FileStream _
           ("c:\SQL Server Development with VBDotNet\Chapter12\UnFormattedEmployees.xml", _
           System.IO.FileMode.Create)
-        xcmd.ExecuteToStream(fsUnFormatted)
-        fsUnFormatted.Close()
+        Try
+            xcmd.ExecuteToStream(fsUnFormatted)
+        Finally
+            fsUnFormatted.Close()
+        End Try
 
         ' XslPath is set only after the raw output is saved. The first file gets untransformed XML
         ' and the second execution returns the stylesheet's output.
@@ -487,10 +501,11 @@ Friend NotInheritable Class XmlSampleRunner
         Dim myHTML As String
         Dim fsFormatted As New IO.FileStream _
             ("c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", _
-             IO.FileMode.OpenOrCreate)
+             IO.FileMode.Create)
 
         Dim myStreamWriter As New IO.StreamWriter(fsFormatted)
         myHTML = myReader.ReadToEnd
+        myReader.Close()
         myStreamWriter.Write(myHTML)
         myStreamWriter.Close()
 

@@ -40,10 +40,12 @@ Friend NotInheritable Class XmlSqlSamples
 			FileMode.Create)
 
 		' Issue the command and save the data to a file
-		objSqlCmd.ExecuteToStream(fsShippers)
-
-		' Close the stream
-		fsShippers.Close()
+		Try
+			objSqlCmd.ExecuteToStream(fsShippers)
+		Finally
+			' Close the stream
+			fsShippers.Close()
+		End Try
 
 	End Sub
 #End Region
@@ -76,10 +78,12 @@ Friend NotInheritable Class XmlSqlSamples
 			FileMode.Create)
 
 		' Issue the command and save the data to a file
-		objSqlCmd.ExecuteToStream(fsShippers)
-
-		' Close the stream
-		fsShippers.Close()
+		Try
+			objSqlCmd.ExecuteToStream(fsShippers)
+		Finally
+			' Close the stream
+			fsShippers.Close()
+		End Try
 	End Sub
 #End Region
 
@@ -110,10 +114,12 @@ Friend NotInheritable Class XmlSqlSamples
 			FileMode.Create)
 
 		' Issue the command and save the data to a file
-		objSqlCmd.ExecuteToStream(fsShippers)
-
-		' Close the stream
-		fsShippers.Close()
+		Try
+			objSqlCmd.ExecuteToStream(fsShippers)
+		Finally
+			' Close the stream
+			fsShippers.Close()
+		End Try
 	End Sub
 #End Region
 
@@ -348,22 +354,24 @@ Friend NotInheritable Class XmlSqlSamples
 		Dim daCustOrders As SqlDataAdapter
 		Dim dsCustOrders As New DataSet("CustomerOrders")
 
-		' Fill the customers, orders and order details tables
-		daCustOrders = New SqlDataAdapter( _
-			"SELECT CustomerID, CompanyName, ContactName, Phone FROM Customers", cnnNorthwind)
-		' Table names given to Fill become element names; the XPath queries below rely on
-		' Customers, Orders and OrderDetails.
-		daCustOrders.Fill(dsCustOrders, "Customers")
+		Try
+			' Fill the customers, orders and order details tables
+			daCustOrders = New SqlDataAdapter( _
+				"SELECT CustomerID, CompanyName, ContactName, Phone FROM Customers", cnnNorthwind)
+			' Table names given to Fill become element names; the XPath queries below rely on
+			' Customers, Orders and OrderDetails.
+			daCustOrders.Fill(dsCustOrders, "Customers")
 
-		daCustOrders.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM Orders"
-		daCustOrders.Fill(dsCustOrders, "Orders")
+			daCustOrders.SelectCommand.CommandText = "SELECT OrderID, OrderDate, CustomerID FROM Orders"
+			daCustOrders.Fill(dsCustOrders, "Orders")
 
-		daCustOrders.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
-		' Brackets are needed for the space in the source name; the DataSet table drops it so
-		' it is a valid element name.
-		daCustOrders.Fill(dsCustOrders, "OrderDetails")
-
-		cnnNorthwind.Close()
+			daCustOrders.SelectCommand.CommandText = "SELECT * FROM [Order Details]"
+			' Brackets are needed for the space in the source name; the DataSet table drops it so
+			' it is a valid element name.
+			daCustOrders.Fill(dsCustOrders, "OrderDetails")
+		Finally
+			cnnNorthwind.Close()
+		End Try
 
 		' Relate the tables and nest the child rows
 		dsCustOrders.Relations.Add("CustOrders", _
@@ -656,10 +664,13 @@ Friend NotInheritable Class XmlSqlSamples
 		fsXml = New FileStream( _
 			"c:\SQL Server Development with VBDotNet\Chapter12\UnFormattedEmployees.xml", _
 			FileMode.Create)
-		objSqlCmd.ExecuteToStream(fsXml)
-		' XslPath is still unset, so this file gets the untransformed result; the style sheet
-		' applies only to the next execution.
-		fsXml.Close()
+		Try
+			objSqlCmd.ExecuteToStream(fsXml)
+			' XslPath is still unset, so this file gets the untransformed result; the style sheet
+			' applies only to the next execution.
+		Finally
+			fsXml.Close()
+		End Try
 
 		' Apply the style sheet
 		objSqlCmd.XslPath = "..\MyXSL.xslt"
@@ -673,11 +684,12 @@ Friend NotInheritable Class XmlSqlSamples
 		' Save the formatted HTML
 		fsHtml = New FileStream( _
 			"c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html", _
-			FileMode.OpenOrCreate)
+			FileMode.Create)
 
 		Dim strHtml As String
 		Dim swEmployees As New StreamWriter(fsHtml)
 		strHtml = srEmployees.ReadToEnd
+		srEmployees.Close()
 		swEmployees.Write(strHtml)
 		swEmployees.Close()
 	End Sub
