@@ -176,32 +176,61 @@ namespace WebCalculator
 
 		private void Button1_Click(System.Object sender, System.EventArgs e)
 		{
-			sgn1 = Conversions.ToSingle(TextBox1.Text) + Conversions.ToSingle(TextBox2.Text);
-			TextBox3.Text = sgn1.ToString();
+			try
+			{
+				sgn1 = Conversions.ToSingle(TextBox1.Text) + Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sgn1.ToString();
+			}
+			catch (InvalidCastException ex)
+			{
+				// An empty box or text that is not a number: sgn1 stays 0, so the message shows black.
+				TextBox3.Text = ex.Message;
+			}
 			
 			ColorTextInTextBox3();
 		}
 
         private void Button2_Click(System.Object sender, System.EventArgs e)
 		{
-			sgn1 = Conversions.ToSingle(TextBox1.Text) - Conversions.ToSingle(TextBox2.Text); 
-			TextBox3.Text = sgn1.ToString();
+			try
+			{
+				sgn1 = Conversions.ToSingle(TextBox1.Text) - Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sgn1.ToString();
+			}
+			catch (InvalidCastException ex)
+			{
+				TextBox3.Text = ex.Message;
+			}
 			
 			ColorTextInTextBox3();
 		}
 
 		private void Button3_Click(System.Object sender, System.EventArgs e)
 		{
-			sgn1 = Conversions.ToSingle(TextBox1.Text) * Conversions.ToSingle(TextBox2.Text); 
-			TextBox3.Text = sgn1.ToString();
+			try
+			{
+				sgn1 = Conversions.ToSingle(TextBox1.Text) * Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sgn1.ToString();
+			}
+			catch (InvalidCastException ex)
+			{
+				TextBox3.Text = ex.Message;
+			}
 			
 			ColorTextInTextBox3();
 		}
 
 		private void Button4_Click(System.Object sender, System.EventArgs e)
 		{
-			sgn1 = Conversions.ToSingle(TextBox1.Text) / Conversions.ToSingle(TextBox2.Text); 
-			TextBox3.Text = sgn1.ToString();
+			try
+			{
+				sgn1 = Conversions.ToSingle(TextBox1.Text) / Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sgn1.ToString();
+			}
+			catch (InvalidCastException ex)
+			{
+				TextBox3.Text = ex.Message;
+			}
 			
 			ColorTextInTextBox3();
 		}

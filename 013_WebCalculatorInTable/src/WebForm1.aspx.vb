@@ -35,33 +35,50 @@ Public Class WebForm1
 
     ''' <summary>
     ''' CSng throws an InvalidCastException when either box is empty or not a number, and it parses
-    ''' using the server's current culture.
+    ''' using the server's current culture. Each button then shows the exception's message.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' Toplama islemi
-        sng1 = CSng(TextBox1.Text) + CSng(Textbox2.Text)
-        Textbox3.Text = sng1.ToString
+        Try
+            sng1 = CSng(TextBox1.Text) + CSng(Textbox2.Text)
+            Textbox3.Text = sng1.ToString
+        Catch ex As InvalidCastException
+            ' sng1 stays 0, so the message shows black.
+            Textbox3.Text = ex.Message
+        End Try
         ' Must run after sng1 is assigned, because the color is taken from that field.
         ColorTextInTextBox3()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        sng1 = CSng(TextBox1.Text) - CSng(Textbox2.Text)
-        Textbox3.Text = sng1.ToString
+        Try
+            sng1 = CSng(TextBox1.Text) - CSng(Textbox2.Text)
+            Textbox3.Text = sng1.ToString
+        Catch ex As InvalidCastException
+            Textbox3.Text = ex.Message
+        End Try
         ColorTextInTextBox3()
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        sng1 = CSng(TextBox1.Text) * CSng(Textbox2.Text)
-        Textbox3.Text = sng1.ToString
+        Try
+            sng1 = CSng(TextBox1.Text) * CSng(Textbox2.Text)
+            Textbox3.Text = sng1.ToString
+        Catch ex As InvalidCastException
+            Textbox3.Text = ex.Message
+        End Try
         ColorTextInTextBox3()
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         ' Single division does not throw on a zero divisor: 5 / 0 gives Infinity, shown green, and
         ' 0 / 0 gives NaN, which fails both comparisons and shows black.
-        sng1 = CSng(TextBox1.Text) / CSng(Textbox2.Text)
-        Textbox3.Text = sng1.ToString
+        Try
+            sng1 = CSng(TextBox1.Text) / CSng(Textbox2.Text)
+            Textbox3.Text = sng1.ToString
+        Catch ex As InvalidCastException
+            Textbox3.Text = ex.Message
+        End Try
         ColorTextInTextBox3()
     End Sub
 

@@ -21,6 +21,9 @@ namespace CsTests
             Assert.Contains("color:Black;", browser.Tag("TextBox3"));
             browser.Click("Button4", "TextBox1", "3", "TextBox2", "4");
             Assert.Equal("0.75", browser.Value("TextBox3"));
+            browser.Click("Button4", "TextBox1", "abc", "TextBox2", "4");
+            Assert.Contains("\"abc\"", browser.Value("TextBox3"));
+            Assert.Contains("color:Black;", browser.Tag("TextBox3"));
         }
     }
 

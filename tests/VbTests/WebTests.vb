@@ -16,6 +16,9 @@ Public Class WebCalculatorInTableTests
         Assert.Contains("color:Black;", browser.Html)
         browser.Click("Button4", "TextBox1", "3", "Textbox2", "4")
         Assert.Equal("0.75", browser.Value("Textbox3"))
+        browser.Click("Button4", "TextBox1", "abc", "Textbox2", "4")
+        Assert.Contains("""abc""", browser.Value("Textbox3"))
+        Assert.Contains("color:Black;", browser.Html)
     End Sub
 
 End Class
