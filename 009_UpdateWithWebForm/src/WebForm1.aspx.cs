@@ -393,16 +393,18 @@ namespace UpdateWithWebForm
 		{
 			DataView dvdas1 = new DataView(das1.Tables["ASPNETShippers"]);
 			// The sort on ShipperID is what lets Find search by key. Find returns the row's
-			// position within the sorted view, which is then used as an index into the unsorted
-			// table; the two agree only when the fill order matches ShipperID order. When no row
-			// matches, Find returns -1 and the Rows indexer throws.
+			// position within the sorted view, so the row is taken from the view. A key box that
+			// holds no shipper's ID changes nothing.
 			dvdas1.Sort = "ShipperID";
 
 			DataRow rng1;
 			// TextBox1 holds the ShipperID shown by MoveToRow, so the key comes from the page
 			// rather than from MyRowID.
-			int i = dvdas1.Find(TextBox1.Text);
-			rng1 = das1.Tables["ASPNETShippers"].Rows[i];
+			int id;
+			int i = int.TryParse(TextBox1.Text, out id) ? dvdas1.Find(id) : -1;
+			if (i < 0)
+				return;
+			rng1 = dvdas1[i].Row;
 			rng1["CompanyName"] = TextBox2.Text;
 			rng1["Phone"] = TextBox3.Text;
 
@@ -442,14 +444,17 @@ namespace UpdateWithWebForm
 		{
 			DataView dvdas1 = new DataView(das1.Tables["ASPNETShippers"]);
 			dvdas1.Sort = "ShipperID";
-			int i = dvdas1.Find(TextBox1.Text);
+			int id;
+			int i = int.TryParse(TextBox1.Text, out id) ? dvdas1.Find(id) : -1;
+			if (i < 0)
+				return;
 			// Delete only marks the row; it stays in Rows until Update runs the DeleteCommand and
 			// accepts the change, which lowers Rows.Count by one.
-			das1.Tables["ASPNETShippers"].Rows[i].Delete();
+			dvdas1[i].Row.Delete();
 			dap1.Update(das1, "ASPNETShippers");
 			// Stepping back one row keeps the index valid after the count shrinks: deleting the
-			// last of 5 rows at index 4 leaves index 3. If the table is now empty, index 0 is
-			// still passed to MoveToRow and the Rows indexer throws.
+			// last of 5 rows at index 4 leaves index 3. If the table is now empty, MoveToRow
+			// clears the boxes.
 			if ((int)Session["MyRowID"] > 0)
 			{
 				Session["MyRowID"] = (int)Session["MyRowID"] - 1;
@@ -462,7 +467,12 @@ namespace UpdateWithWebForm
 
 			// the MyRowID session variable contains
 			//the current row index
-
+			if (das1.Tables["ASPNETShippers"].Rows.Count == 0)
+			{
+				// No shipper is left to show.
+				cmdClear_Click(this, System.EventArgs.Empty);
+				return;
+			}
 			TextBox1.Text = System.Convert.ToString(das1.Tables["ASPNETShippers"].Rows[(int)Session["MyRowID"]][0]);
 			TextBox2.Text = System.Convert.ToString(das1.Tables["ASPNETShippers"].Rows[(int)Session["MyRowID"]][1]);
 			TextBox3.Text = System.Convert.ToString(das1.Tables["ASPNETShippers"].Rows[(int)Session["MyRowID"]][2]);

@@ -94,11 +94,15 @@ Public Class WebForm1
 
     ''' <summary>
     ''' Reads columns by position, so the SELECT * column order decides which field goes into which
-    ''' text box. Expects the session index to fall within the table.
+    ''' text box. Expects the session index to fall within the table; an empty table clears the boxes.
     ''' </summary>
     Sub MoveToRow()
         Dim dRow As DataRow
         Dim MyData As String
+        If das1.Tables("ASPNETShippers").Rows.Count = 0 Then
+            cmdClear_Click(Me, EventArgs.Empty)
+            Exit Sub
+        End If
         dRow = das1.Tables("ASPNETShippers").Rows(Session("MyRowID"))
         MyData = dRow.Item(0)
         TextBox1.Text = MyData
@@ -186,11 +190,15 @@ Public Class WebForm1
     Private Sub cmdDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDelete.Click
         Dim MyDataView As DataView
         Dim position As Integer
+        Dim id As Integer
         MyDataView = New DataView(das1.Tables("ASPNETShippers"))
         MyDataView.Sort = "ShipperID"
-        ' Find searches the sort key, so the view must be sorted on ShipperID first.
-        position = MyDataView.Find(TextBox1.Text)
-        das1.Tables("ASPNETShippers").Rows(position).Delete()
+        ' Find searches the sort key, so the view must be sorted on ShipperID first. It returns
+        ' the position within the sorted view, so the row is taken from the view; a key box that
+        ' holds no shipper's ID deletes nothing.
+        position = If(Integer.TryParse(TextBox1.Text, id), MyDataView.Find(id), -1)
+        If position < 0 Then Exit Sub
+        MyDataView(position).Row.Delete()
         dap1.Update(das1, "ASPNETShippers")
 
         ' Row positions shift after a delete, so browsing starts again at the first row.

@@ -64,6 +64,12 @@ namespace CsTests
 
             page.Click("cmdClear");
             Assert.Equal(new[] { "", "", "" }, new[] { page.Value("TextBox1"), page.Value("TextBox2"), page.Value("TextBox3") });
+
+            page.Click("cmdModify").Click("cmdDelete", "TextBox1", "99");
+            Assert.Equal(3, SetupForWebUpdateSampleTests.Scalar("SELECT COUNT(*) FROM ASPNETShippers"));
+            Assert.Equal("2", page.Click("cmdFirst").Click("cmdDelete").Value("TextBox1"));
+            Assert.Equal("3", page.Click("cmdDelete").Value("TextBox1"));
+            Assert.Equal("", page.Click("cmdDelete").Value("TextBox1"));
         }
     }
 }

@@ -36,6 +36,12 @@ Public Class ValidatorCollectionSampleTests
         Assert.Equal(0, Scalar("SELECT COUNT(*) FROM ASPNETShippers WHERE ShipperID = 4"))
         Assert.Equal("1", browser.Value("TextBox1"))
         Assert.Equal("", browser.Click("cmdClear").Value("TextBox2"))
+
+        browser.Click("cmdDelete", "TextBox1", "99")
+        Assert.Equal(3, Scalar("SELECT COUNT(*) FROM ASPNETShippers"))
+        Assert.Equal("2", browser.Click("cmdFirst").Click("cmdDelete").Value("TextBox1"))
+        Assert.Equal("3", browser.Click("cmdDelete").Value("TextBox1"))
+        Assert.Equal("", browser.Click("cmdDelete").Value("TextBox1"))
     End Sub
 
     <Fact>
