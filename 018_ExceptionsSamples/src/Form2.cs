@@ -150,8 +150,17 @@ namespace ExceptionsSamples
             byte byteVal1;
             byte byteVal2;
             byte byteProduct;
-            byteVal1 = Conversions.ToByte(TextBox1.Text);
-            byteVal2 = Conversions.ToByte(TextBox2.Text);
+            try
+            {
+                byteVal1 = Conversions.ToByte(TextBox1.Text);
+                byteVal2 = Conversions.ToByte(TextBox2.Text);
+            }
+            // An empty box, text that is not a number, or a number outside 0 to 255.
+            catch (Exception ex) when (ex is InvalidCastException || ex is OverflowException)
+            {
+                Interaction.MsgBox(ex.Message);
+                return;
+            }
             if (decimal.Compare(Math.Round(Conversions.ToDecimal(TextBox1.Text), 0), Conversions.ToDecimal(TextBox1.Text)) != 0)
             {
                 TextBox1.Text = Math.Round(Conversions.ToDecimal(TextBox1.Text), 0).ToString();

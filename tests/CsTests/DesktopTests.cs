@@ -70,6 +70,17 @@ namespace CsTests
             Assert.Equal("9", truncated);
             Assert.Equal("3", rounded);
             Assert.Equal(new[] { "Truncated any values after decimal points to provide whole number inputs." }, boxes);
+
+            using (var form = new ExceptionsSamples.Form2())
+            {
+                form.Show();
+                var multiply = (Button)form.Controls["Button1"];
+                form.Controls["TextBox1"].Text = "abc";
+                form.Controls["TextBox2"].Text = "3";
+                Assert.Contains("\"abc\"", MessageBoxes.Answering(multiply.PerformClick).Single());
+                form.Controls["TextBox1"].Text = "300";
+                Assert.Contains("overflow", MessageBoxes.Answering(multiply.PerformClick).Single());
+            }
         }
     }
 

@@ -68,6 +68,8 @@ Public Class NthRootServiceTests
             form.Controls("TextBox2").Text = "3"
             CType(form.Controls("Button1"), Button).PerformClick()
             Assert.Equal(2, Double.Parse(form.Controls("TextBox3").Text), 9)
+            form.Controls("TextBox1").Text = "abc"
+            Assert.Contains("""abc""", Answering(AddressOf CType(form.Controls("Button1"), Button).PerformClick).Single())
         End Using
     End Sub
 
