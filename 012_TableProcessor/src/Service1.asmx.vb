@@ -64,22 +64,27 @@ Public Class Service1
         strConnection = csBuilder.ConnectionString
         Dim SqlConnection1 As New SqlConnection(strConnection)
         SqlConnection1.Open()
-        Dim SqlCommand1 As SqlCommand
-        SqlCommand1 = SqlConnection1.CreateCommand()
-        Dim tableParts() As String = atablename.Split("."c)
-        Dim intPart As Integer
-        For intPart = 0 To tableParts.Length - 1
-            tableParts(intPart) = "[" & tableParts(intPart).Trim("["c, "]"c).Replace("]", "]]") & "]"
-        Next
-        SqlCommand1.CommandText = "SELECT * FROM " & String.Join(".", tableParts)
-        Dim datareader As SqlDataReader = SqlCommand1.ExecuteReader()
-        Do While datareader.Read()
-            strValues = strValues & CStr(datareader.GetValue(0)) & ", "
-            intCount = intCount + 1
-        Loop
-        strValues = "Values in column 1 are: " & strValues
-        datareader.Close()
-        SqlConnection1.Close()
+        Try
+            Dim SqlCommand1 As SqlCommand
+            SqlCommand1 = SqlConnection1.CreateCommand()
+            Dim tableParts() As String = atablename.Split("."c)
+            Dim intPart As Integer
+            For intPart = 0 To tableParts.Length - 1
+                tableParts(intPart) = "[" & tableParts(intPart).Trim("["c, "]"c).Replace("]", "]]") & "]"
+            Next
+            SqlCommand1.CommandText = "SELECT * FROM " & String.Join(".", tableParts)
+            Dim datareader As SqlDataReader = SqlCommand1.ExecuteReader()
+            Do While datareader.Read()
+                ' Convert.ToString gives an empty string for a database null, where CStr throws.
+                strValues = strValues & Convert.ToString(datareader.GetValue(0)) & ", "
+                intCount = intCount + 1
+            Loop
+            strValues = "Values in column 1 are: " & strValues
+            datareader.Close()
+        Finally
+            ' Closing the connection also closes a reader left open by a failed read.
+            SqlConnection1.Close()
+        End Try
     End Sub
 
 End Class

@@ -7,7 +7,7 @@ Public Class ValidatorCollectionSampleTests
     Private Const Page = "http://localhost/ValidatorCollectionSample/default.aspx"
 
     ''' <summary>Asks the SQL Server stand-in directly, as the sa login.</summary>
-    Private Shared Function Scalar(ByVal sql As String) As Object
+    Friend Shared Function Scalar(ByVal sql As String) As Object
         Using connection As New SqlConnection("Data Source=localhost;Initial Catalog=northwind;User ID=sa")
             connection.Open()
             Return New SqlCommand(sql, connection).ExecuteScalar()
@@ -71,6 +71,10 @@ Public Class TableProcessorTests
         Assert.Equal("Values in column 1 are: 1, 2, 3, ", service.ColumnValues("northwind", "dbo.Shippers"))
         Assert.Contains("Invalid object name 'NoSuchTable'.", Assert.Throws(Of SoapException)(
             Function() service.RowCount("northwind", "NoSuchTable")).Message)
+
+        ValidatorCollectionSampleTests.Scalar("IF EXISTS (SELECT * FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_NAME = 'Notes') DROP TABLE Notes")
+        ValidatorCollectionSampleTests.Scalar("CREATE TABLE Notes (Note nvarchar(40) NULL) INSERT INTO Notes VALUES (NULL)")
+        Assert.Equal("Values in column 1 are: , ", service.ColumnValues("northwind", "Notes"))
     End Sub
 
 End Class
