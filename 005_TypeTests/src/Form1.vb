@@ -59,8 +59,15 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ' Non-numeric text, or text at Integer.MaxValue, raises an exception here.
-        TextBox1.Text = (CInt(TextBox1.Text) + 1).ToString
+        ' Non-numeric text, or text at Integer.MaxValue, raises an exception here, and a message
+        ' box shows it.
+        Try
+            TextBox1.Text = (CInt(TextBox1.Text) + 1).ToString
+        Catch ex As InvalidCastException
+            MsgBox(ex.Message)
+        Catch ex As OverflowException
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -72,13 +79,22 @@ Partial Public Class Form1
         'Test with each of these variables Int32.MinValue, Int32.MaxValue, Int64.MinValue, 
         'Int64.MaxValue, Decimal.MinValue, Decimal.MaxValue
         'FYI - Bit conversions - Int32 = 4 bytes Int64 = 8 bytes Dec = 16 bytes
-        If CDec(TextBox1.Text) > Long.MaxValue Then
-            MsgBox("Number too large for Hex function.")
-        Else
-            ' CLng rounds fractions to even, so 2.5 gives 2. Negative numbers show as 64-bit two's
-            ' complement, so -1 gives FFFFFFFFFFFFFFFF.
-            MsgBox("Hex value of text box equals:" & Chr(13) & Chr(10) & Hex(CLng(TextBox1.Text)))
-        End If
+        Try
+            If CDec(TextBox1.Text) > Long.MaxValue Then
+                MsgBox("Number too large for Hex function.")
+            ElseIf CDec(TextBox1.Text) < Long.MinValue Then
+                MsgBox("Number too small for Hex function.")
+            Else
+                ' CLng rounds fractions to even, so 2.5 gives 2. Negative numbers show as 64-bit two's
+                ' complement, so -1 gives FFFFFFFFFFFFFFFF.
+                MsgBox("Hex value of text box equals:" & Chr(13) & Chr(10) & Hex(CLng(TextBox1.Text)))
+            End If
+        Catch ex As InvalidCastException
+            ' Text that is not a number, such as the hex digits Button4 reads.
+            MsgBox(ex.Message)
+        Catch ex As OverflowException
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click

@@ -5,7 +5,7 @@ Public Class TypeRef
     Private intLocal
 
     Sub New(ByVal myInput As Integer)
-        Dim val1 As Integer = myInput
+        intLocal = myInput
     End Sub
 
     Public Property Value() As Integer

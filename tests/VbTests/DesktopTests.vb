@@ -16,12 +16,18 @@ Public Class TypeTestsTests
             Assert.Equal({"Hex value of text box equals:" & vbCrLf & "FF"}, Answering(AddressOf hex.PerformClick))
             box.Text = "9223372036854775808"
             Assert.Equal({"Number too large for Hex function."}, Answering(AddressOf hex.PerformClick))
+            box.Text = "-9223372036854775809"
+            Assert.Equal({"Number too small for Hex function."}, Answering(AddressOf hex.PerformClick))
 
             Dim number = CType(form.Controls("Button4"), Button)
             box.Text = "1F"
             Assert.Equal({"Long value for text box equals:" & vbCrLf & "31"}, Answering(AddressOf number.PerformClick))
             box.Text = "8000000000000000"
             Assert.StartsWith("Hex values beyond 7FFFFFFFFFFFFFFF", Answering(AddressOf number.PerformClick).Single())
+
+            box.Text = "1F"
+            Assert.Contains("""1F""", Answering(AddressOf hex.PerformClick).Single())
+            Assert.Contains("""1F""", Answering(AddressOf CType(form.Controls("Button2"), Button).PerformClick).Single())
         End Using
     End Sub
 
