@@ -154,6 +154,8 @@ namespace CallOneFormFromAnother
                 Form2.Downpix = 400;
                 // ShowDialog blocks until Form2 closes, so its text must be set beforehand.
                 Form2.ShowDialog();
+                // A closed modal form is only hidden, so it is disposed here.
+                Form2.Dispose();
             }
             else if (Interaction.MsgBox("OK, I am opening Form2 as a Modeless form.", MsgBoxStyle.OkCancel) == MsgBoxResult.Ok)
             {

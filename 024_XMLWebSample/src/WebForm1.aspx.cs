@@ -66,8 +66,15 @@ namespace XMLWebSample
             XmlTextWriter xmlwriter = new XmlTextWriter(fs, System.Text.Encoding.Unicode);
             // DiffGram mode writes both the original and current value of each row, so the changed
             // first name is recorded alongside its loaded value.
-            ds.WriteXml(xmlwriter, XmlWriteMode.DiffGram);
-            xmlwriter.Close();
+            try
+            {
+                ds.WriteXml(xmlwriter, XmlWriteMode.DiffGram);
+            }
+            finally
+            {
+                // Closing the writer also closes the file stream.
+                xmlwriter.Close();
+            }
 
             //Update the Database 
             adap.Update(ds);
