@@ -1,6 +1,20 @@
 Imports System.IO
 Imports System.Xml.Linq
 
+' Form1 reads its logins through ConfigurationManager, from this assembly's App.config. Under
+' Mono a web service client, once it has run in this process, leaves ConfigurationManager reading
+' System.Web's configuration instead, so these tests run before the other classes.
+<Assembly: TestCollectionOrderer("VbTests.XMLSamplesFirst", "VbTests")>
+
+Public Class XMLSamplesFirst
+    Implements ITestCollectionOrderer
+
+    Public Function OrderTestCollections(ByVal collections As IEnumerable(Of ITestCollection)) As IEnumerable(Of ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
+        Return collections.OrderBy(Function(c) c.DisplayName <> "Test collection for VbTests.XMLSamplesTests")
+    End Function
+
+End Class
+
 Public Class XMLSamplesTests
 
     Private Shared ReadOnly Bin As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../004_XMLSamples/src/bin"))
