@@ -7,7 +7,7 @@ namespace WebCalculator
 {
     public class Global : System.Web.HttpApplication
     {
-    #region "IL_INIT_METADATA"
+    #region "Component Designer Generated Code"
     private System.ComponentModel.IContainer components;
     #endregion 
 

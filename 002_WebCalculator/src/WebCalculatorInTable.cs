@@ -168,7 +168,7 @@ namespace WebCalculator
 
         #region "Variables"
 
-		private System.Single sgn1;
+		private System.Single sng1;
 
         #endregion
 
@@ -178,12 +178,12 @@ namespace WebCalculator
 		{
 			try
 			{
-				sgn1 = Conversions.ToSingle(TextBox1.Text) + Conversions.ToSingle(TextBox2.Text);
-				TextBox3.Text = sgn1.ToString();
+				sng1 = Conversions.ToSingle(TextBox1.Text) + Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sng1.ToString();
 			}
 			catch (InvalidCastException ex)
 			{
-				// An empty box or text that is not a number: sgn1 stays 0, so the message shows black.
+				// An empty box or text that is not a number: sng1 stays 0, so the message shows black.
 				TextBox3.Text = ex.Message;
 			}
 			
@@ -194,8 +194,8 @@ namespace WebCalculator
 		{
 			try
 			{
-				sgn1 = Conversions.ToSingle(TextBox1.Text) - Conversions.ToSingle(TextBox2.Text);
-				TextBox3.Text = sgn1.ToString();
+				sng1 = Conversions.ToSingle(TextBox1.Text) - Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sng1.ToString();
 			}
 			catch (InvalidCastException ex)
 			{
@@ -209,8 +209,8 @@ namespace WebCalculator
 		{
 			try
 			{
-				sgn1 = Conversions.ToSingle(TextBox1.Text) * Conversions.ToSingle(TextBox2.Text);
-				TextBox3.Text = sgn1.ToString();
+				sng1 = Conversions.ToSingle(TextBox1.Text) * Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sng1.ToString();
 			}
 			catch (InvalidCastException ex)
 			{
@@ -224,8 +224,8 @@ namespace WebCalculator
 		{
 			try
 			{
-				sgn1 = Conversions.ToSingle(TextBox1.Text) / Conversions.ToSingle(TextBox2.Text);
-				TextBox3.Text = sgn1.ToString();
+				sng1 = Conversions.ToSingle(TextBox1.Text) / Conversions.ToSingle(TextBox2.Text);
+				TextBox3.Text = sng1.ToString();
 			}
 			catch (InvalidCastException ex)
 			{
@@ -239,10 +239,10 @@ namespace WebCalculator
 
         public void ColorTextInTextBox3()
 		{
-			if (sgn1 > 0) {
+			if (sng1 > 0) {
 				TextBox3.ForeColor = Color.Green;
 			}
-			else if (sgn1 < 0) {
+			else if (sng1 < 0) {
 				TextBox3.ForeColor = Color.Red;
 			}
 			else {
