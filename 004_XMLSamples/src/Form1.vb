@@ -87,8 +87,8 @@ Public Class Form1
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim myCommand As SqlXmlCommand
-        Dim Text1 As String = "Provider=SQLOLEDB;Server=(local);database=Northwind;Integrated Security=SSPI"
-        myCommand = New SqlXmlCommand(Text1)
+        Dim connString As String = "Provider=SQLOLEDB;Server=(local);database=Northwind;Integrated Security=SSPI"
+        myCommand = New SqlXmlCommand(connString)
         ' FOR XML AUTO returns one top-level element per row, so RootTag wraps them in a single
         ' root element to make a well-formed document.
         myCommand.RootTag = "Shippers"
@@ -107,8 +107,8 @@ Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim myCommand As SqlXmlCommand
-        Dim Text1 As String = "Provider=SQLOLEDB;Server=(local);database=Northwind;Integrated Security=SSPI"
-        myCommand = New SqlXmlCommand(Text1)
+        Dim connString As String = "Provider=SQLOLEDB;Server=(local);database=Northwind;Integrated Security=SSPI"
+        myCommand = New SqlXmlCommand(connString)
         myCommand.RootTag = "Products"
         myCommand.CommandType = SqlXmlCommandType.Sql
         myCommand.CommandText = "SELECT * FROM Products FOR XML AUTO"

@@ -549,7 +549,7 @@ Module Module1
         strFileName = "c:\SQL Server Development with VBDotNet\Chapter12\FormattedEmployees.html"
         fs = New FileStream(strFileName, FileMode.Create)
         ' StreamWriter writes UTF-8 by default, and closing it at the end also closes fs.
-        Dim sw2 As StreamWriter = New StreamWriter(CType(fs, Stream))
+        Dim sw2 As StreamWriter = New StreamWriter(fs)
         xmlText = sr.ReadToEnd()
         sr.Close()
         sw2.Write(xmlText)

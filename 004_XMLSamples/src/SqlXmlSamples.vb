@@ -264,16 +264,16 @@ Next xmlNode
 End Sub
 Public Shared Sub SelectOrdersForHighPricedItemsNoDataset()
 Dim strXNode, strFinal As String
-Dim strawXml As XmlDocument = New XmlDocument()
+Dim xmlDoc As XmlDocument = New XmlDocument()
 Dim xmlNode As XmlNode
 Dim nodeList As XmlNodeList
 ' Reads the file written by SaveDataSetAsXMLWithSchema, which must run first. Its inline schema
 ' names Customers only in an attribute value, so the XPath below does not match it.
 Dim txtRdr As XmlTextReader = New XmlTextReader("c:\SQL Server Development with VBDotNet\Chapter12\myCustomersSchema.xml")
 txtRdr.MoveToContent()
-strawXml.Load(txtRdr)
+xmlDoc.Load(txtRdr)
 txtRdr.Close()
-nodeList = strawXml.DocumentElement.SelectNodes("descendant::Customers[Orders/OrderDetails/UnitPrice>100]")
+nodeList = xmlDoc.DocumentElement.SelectNodes("descendant::Customers[Orders/OrderDetails/UnitPrice>100]")
 Debug.WriteLine("There are " + nodeList.Count.ToString() + " in the result set.")
 
 For Each xmlNode In nodeList
@@ -343,17 +343,17 @@ Dim sqlXmlAdp As New SqlXmlAdapter(sqlCmd)
 Dim DS1 As New DataSet()
 sqlXmlAdp.Fill(DS1)
 Dim rc As Integer = DS1.Tables(0).Rows.Count()
-' Dim a(rc) gives rc + 1 slots, one more than the row count.
-Dim a(rc) As String
-Dim b(rc) As String
+' Dim firstNames(rc) gives rc + 1 slots, one more than the row count.
+Dim firstNames(rc) As String
+Dim lastNames(rc) As String
 rc = 0
 Dim msg, lstName, newLst As String
 For Each row In DS1.Tables("Emp").Rows()
 msg = msg & row(0) & " " & row(1) & vbCr
-a(rc) = row(0)
+firstNames(rc) = row(0)
 ' Original last names are kept by row position, so the restore below assumes the row order stays
 ' the same.
-b(rc) = row(1)
+lastNames(rc) = row(1)
 rc = rc + 1
 Next
 msg = msg & "Do you want to edit a last name?" & vbCr
@@ -383,7 +383,7 @@ msg = msg & "Restore old names?" & vbCr
 If MsgBox(msg, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 rc = 0
 For Each row In DS1.Tables(0).Rows()
-row(1) = b(rc)
+row(1) = lastNames(rc)
 rc = rc + 1
 Next
 sqlXmlAdp.Update(DS1)

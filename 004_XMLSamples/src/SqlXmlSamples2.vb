@@ -367,7 +367,7 @@ Module SqlXmlSamples2
     Sub UpdateEmployeeNamesXML()
         'Update employee names in Employee Table
         Dim dr As DataRow
-        Dim strNamesOld(), strNamesNew() As String
+        Dim strFirstNames(), strLastNames() As String
         Dim strNames As String
         ' Get the xml template in a DiffGram with original values
         Dim cmd As SqlXmlCommand = New SqlXmlCommand("Provider=sqloledb;Data Source=(local);" + _
@@ -386,15 +386,15 @@ Module SqlXmlSamples2
         Dim i As Integer = ds.Tables(0).Rows.Count
         ' ReDim takes an upper bound, not a count, so 9 rows give indices 0 to 9: one slot
         ' more than there are rows.
-        ReDim strNamesOld(i)
-        ReDim strNamesNew(i)
+        ReDim strFirstNames(i)
+        ReDim strLastNames(i)
         i = 0
         For Each dr In ds.Tables("Emp").Rows
             strNames = strNames & dr(0) & " " & dr(1) & vbCr
             ' Column 0 is the first name and column 1 the last name, stored in the order the
             ' Emp rows were loaded.
-            strNamesOld(i) = dr(0)
-            strNamesNew(i) = dr(1)
+            strFirstNames(i) = dr(0)
+            strLastNames(i) = dr(1)
             i = i + 1
         Next
         strNames = strNames & "Do you want to edit a last name?" & vbCr
@@ -429,10 +429,10 @@ Module SqlXmlSamples2
         If MsgBox(strNames, MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes Then    ' Restore from Original array
             i = 0
             For Each dr In ds.Tables(0).Rows
-                ' strNamesNew holds the last names (column 1) as loaded, so this loop puts
+                ' strLastNames holds the last names (column 1) as loaded, so this loop puts
                 ' each row back to its loaded last name. It relies on the rows keeping the
                 ' order they had in the first loop.
-                dr(1) = strNamesNew(i)
+                dr(1) = strLastNames(i)
                 i = i + 1
             Next
             ' This second Update writes the restored last names back to the database.

@@ -279,15 +279,15 @@ Friend NotInheritable Class SqlXmlSamples3
         Dim xdoc As New XmlDataDocument(dstNW)
         Dim strFilter As String
         Dim nodeCustomer As XmlNode
-        Dim nodeLOCalCollection As XmlNodeList
+        Dim nodeList As XmlNodeList
         Dim rowCustomer As DataRow
         Dim intI As Integer
 
-        nodeLOCalCollection = xdoc.DocumentElement.SelectNodes(
+        nodeList = xdoc.DocumentElement.SelectNodes(
             "descendant::Customers[Orders/OrderDetails/UnitPrice>100]")
-        Debug.WriteLine("There are " & nodeLOCalCollection.Count.ToString &
+        Debug.WriteLine("There are " & nodeList.Count.ToString &
                         " in the result set.")
-        For Each nodeCustomer In nodeLOCalCollection
+        For Each nodeCustomer In nodeList
             rowCustomer = xdoc.GetRowFromElement(CType(nodeCustomer, XmlElement))
             ' Columns 0 to 3 are CustomerID, CompanyName, ContactName and Phone, in the order
             ' of the Customers SELECT.
@@ -385,15 +385,15 @@ Friend NotInheritable Class SqlXmlSamples3
         Dim intNumberOFRows As Integer = dstEmps.Tables(0).Rows.Count
         ' A VB array bound of n gives n + 1 elements. With 9 rows there are 10 slots, and the
         ' last stays Nothing.
-        Dim strOldNames() As String = New String(intNumberOFRows) {}
-        Dim strNewNames() As String = New String(intNumberOFRows) {}
+        Dim strFirstNames() As String = New String(intNumberOFRows) {}
+        Dim strLastNames() As String = New String(intNumberOFRows) {}
         intI = 0
         For Each datrIterator In dstEmps.Tables("Emp").Rows
             strNamesMsg &= datrIterator(0) & " " & datrIterator(1) & vbCr
-            strOldNames(intI) = datrIterator(0)
-            ' Despite its name, strNewNames holds column 1, the last names as loaded. The
+            strFirstNames(intI) = datrIterator(0)
+            ' strLastNames holds column 1, the last names as loaded. The
             ' restore loop writes them back from here.
-            strNewNames(intI) = datrIterator(1)
+            strLastNames(intI) = datrIterator(1)
             intI = intI + 1
 
         Next
@@ -433,7 +433,7 @@ Friend NotInheritable Class SqlXmlSamples3
             For Each datrIterator In dstEmps.Tables(0).Rows
                 ' The restore goes by position, so the row order must be the same as when the
                 ' arrays were filled.
-                datrIterator(1) = strNewNames(intI)
+                datrIterator(1) = strLastNames(intI)
 
                 intI = intI + 1
             Next
