@@ -22,11 +22,11 @@ namespace UpdateWithWebForm
 			{
 				// The empty branches mirror the button setters, which detach and reattach their
 				// Click handler whenever the control is replaced.
-				if (_TextBox1 != (object)(null))
+				if (_TextBox1 != null)
 				{
 				}
 				_TextBox1 = value;
-				if (_TextBox1 != (object)(null))
+				if (_TextBox1 != null)
 				{
 				}
 			}
@@ -45,10 +45,10 @@ namespace UpdateWithWebForm
 			{
 				// Detaching from the old button before attaching to the new one keeps exactly one
 				// Click handler wired per button.
-				if (_cmdDelete != (object)(null))
+				if (_cmdDelete != null)
 					_cmdDelete.Click -= new System.EventHandler(cmdDelete_Click);
 				_cmdDelete = value;
-				if (_cmdDelete != (object)(null))
+				if (_cmdDelete != null)
 					_cmdDelete.Click += new System.EventHandler(cmdDelete_Click);
 			}
 		}
@@ -65,11 +65,11 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_Label3 != (object)(null))
+				if (_Label3 != null)
 				{
 				}
 				_Label3 = value;
-				if (_Label3 != (object)(null))
+				if (_Label3 != null)
 				{
 				}
 			}
@@ -86,10 +86,10 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_cmdInsert != (object)(null))
+				if (_cmdInsert != null)
 					_cmdInsert.Click -= new System.EventHandler(cmdInsert_Click);
 				_cmdInsert = value;
-				if (_cmdInsert != (object)(null))
+				if (_cmdInsert != null)
 					_cmdInsert.Click += new System.EventHandler(cmdInsert_Click);
 			}
 		}
@@ -106,11 +106,11 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_Label2 != (object)(null))
+				if (_Label2 != null)
 				{
 				}
 				_Label2 = value;
-				if (_Label2 != (object)(null))
+				if (_Label2 != null)
 				{
 				}
 			}
@@ -127,10 +127,10 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_cmdClear != (object)(null))
+				if (_cmdClear != null)
 					_cmdClear.Click -= new System.EventHandler(cmdClear_Click);
 				_cmdClear = value;
-				if (_cmdClear != (object)(null))
+				if (_cmdClear != null)
 					_cmdClear.Click += new System.EventHandler(cmdClear_Click);
 			}
 		}
@@ -146,10 +146,10 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_cmdModify != (object)(null))
+				if (_cmdModify != null)
 					_cmdModify.Click -= new System.EventHandler(cmdModify_Click);
 				_cmdModify = value;
-				if (_cmdModify != (object)(null))
+				if (_cmdModify != null)
 					_cmdModify.Click += new System.EventHandler(cmdModify_Click);
 			}
 		}
@@ -166,11 +166,11 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_Label1 != (object)(null))
+				if (_Label1 != null)
 				{
 				}
 				_Label1 = value;
-				if (_Label1 != (object)(null))
+				if (_Label1 != null)
 				{
 				}
 			}
@@ -187,10 +187,10 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_cmdLast != (object)(null))
+				if (_cmdLast != null)
 					_cmdLast.Click -= new System.EventHandler(cmdLast_Click);
 				_cmdLast = value;
-				if (_cmdLast != (object)(null))
+				if (_cmdLast != null)
 					_cmdLast.Click += new System.EventHandler(cmdLast_Click);
 			}
 		}
@@ -206,10 +206,10 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_cmdPrevious != (object)(null))
+				if (_cmdPrevious != null)
 					_cmdPrevious.Click -= new System.EventHandler(cmdPrevious_Click);
 				_cmdPrevious = value;
-				if (_cmdPrevious != (object)(null))
+				if (_cmdPrevious != null)
 					_cmdPrevious.Click += new System.EventHandler(cmdPrevious_Click);
 			}
 		}
@@ -225,11 +225,11 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_TextBox2 != (object)(null))
+				if (_TextBox2 != null)
 				{
 				}
 				_TextBox2 = value;
-				if (_TextBox2 != (object)(null))
+				if (_TextBox2 != null)
 				{
 				}
 			}
@@ -246,10 +246,10 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_cmdFirst != (object)(null))
+				if (_cmdFirst != null)
 					_cmdFirst.Click -= new System.EventHandler(cmdFirst_Click);
 				_cmdFirst = value;
-				if (_cmdFirst != (object)(null))
+				if (_cmdFirst != null)
 					_cmdFirst.Click += new System.EventHandler(cmdFirst_Click);
 			}
 		}
@@ -265,10 +265,10 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_cmdNext != (object)(null))
+				if (_cmdNext != null)
 					_cmdNext.Click -= new System.EventHandler(cmdNext_Click);
 				_cmdNext = value;
-				if (_cmdNext != (object)(null))
+				if (_cmdNext != null)
 					_cmdNext.Click += new System.EventHandler(cmdNext_Click);
 			}
 		}
@@ -284,11 +284,11 @@ namespace UpdateWithWebForm
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				if (_TextBox3 != (object)(null))
+				if (_TextBox3 != null)
 				{
 				}
 				_TextBox3 = value;
-				if (_TextBox3 != (object)(null))
+				if (_TextBox3 != null)
 				{
 				}
 			}
