@@ -323,7 +323,7 @@ Module Module1
     ''' <summary>
     ''' das1 must already hold a Shippers table with ShipperID, CompanyName and Phone columns.
     ''' </summary>
-    Sub foo(ByVal cnn1 As SqlConnection, ByVal dap1 As SqlDataAdapter, _
+    Sub InsertANewShipper(ByVal cnn1 As SqlConnection, ByVal dap1 As SqlDataAdapter, _
         ByVal das1 As DataSet, ByVal InCompanyName As String, _
         ByVal InPhone As String)
         Dim MyParameter As SqlParameter
