@@ -165,10 +165,10 @@ namespace Page1QSPage2 {
         
         private void Page_Load(object sender, System.EventArgs e) {
             if (this.IsPostBack) {
-                string _loginURL;
-                _loginURL = (("http://localhost/Page2/WebForm1.aspx?UserID=" 
-                            + (HttpUtility.UrlEncode(this.UserID.Text) + ("&Password=" + HttpUtility.UrlEncode(this.Password.Text)))));
-                this.Response.Redirect(_loginURL);
+                string loginURL;
+                loginURL = "http://localhost/Page2/WebForm1.aspx?UserID=" 
+                            + HttpUtility.UrlEncode(this.UserID.Text) + "&Password=" + HttpUtility.UrlEncode(this.Password.Text);
+                this.Response.Redirect(loginURL);
             }
         }
         

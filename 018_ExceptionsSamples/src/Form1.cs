@@ -230,8 +230,7 @@ namespace ExceptionsSamples
             catch (OverflowException exc)
             {
                 ProjectData.SetProjectError(exc);
-                OverflowException exc1 = exc;
-                Interaction.MsgBox(exc1.Message + "\r\n" + exc1.ToString());
+                Interaction.MsgBox(exc.Message + "\r\n" + exc.ToString());
                 Interaction.MsgBox("Custom message for number too large.");
                 ProjectData.ClearProjectError();
             }
@@ -249,8 +248,7 @@ namespace ExceptionsSamples
             catch (InvalidCastException exc)
             {
                 ProjectData.SetProjectError(exc);
-                InvalidCastException exc1 = exc;
-                Interaction.MsgBox(exc1.Message + "\r\n" + exc1.ToString());
+                Interaction.MsgBox(exc.Message + "\r\n" + exc.ToString());
                 Interaction.MsgBox("Custom message for string representing number in wrong format.");
                 ProjectData.ClearProjectError();
             }

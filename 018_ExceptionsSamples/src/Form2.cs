@@ -198,14 +198,12 @@ namespace ExceptionsSamples
             catch (OverflowException ex)
             {
                 ProjectData.SetProjectError(ex);
-                OverflowException ex1 = ex;
                 bolByteOverflow = true;
                 ProjectData.ClearProjectError();
             }
-            catch (Exception ex1)
+            catch (Exception ex)
             {
-                ProjectData.SetProjectError(ex1);
-                Exception ex = ex1;
+                ProjectData.SetProjectError(ex);
                 Interaction.MsgBox(ex.Message);
                 Application.Exit();
                 ProjectData.ClearProjectError();
