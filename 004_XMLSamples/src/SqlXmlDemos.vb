@@ -12,7 +12,7 @@ Module Module1
         Application.Run(New Form1())
     End Sub
 
-    Sub SQLTToXML()
+    Sub SQLToXML()
         Dim strCmd, strSchemaPath, strFileName As String
         Dim myFileStream As FileStream
 

@@ -87,9 +87,9 @@ Friend NotInheritable Class XmlSqlSamples
 	End Sub
 #End Region
 
-#Region " Getting an XML stream  the database "
+#Region " Getting an XML stream from the database "
 
-	' Getting an XML stream  the database.
+	' Getting an XML stream from the database.
 	Public Shared Sub QueryShippersWithXmlSchema()
 
 		'create a new SqlXmlCommand object
