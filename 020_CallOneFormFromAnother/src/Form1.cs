@@ -143,27 +143,27 @@ namespace CallOneFormFromAnother
         public void OpenForm2()
         {
             // A new Form2 is built on every click, so several modeless copies can be open at once.
-            var Form2 = new Form2();
-            Form2.Button1.Text = "Close";
+            var form2 = new Form2();
+            form2.Button1.Text = "Close";
 
             // Downpix must be set before Show or ShowDialog, because Form2_Load reads it when the
             // form first appears.
             if (Interaction.MsgBox("Open Form2 as Modal", MsgBoxStyle.YesNo) == MsgBoxResult.Yes)
             {
-                Form2.TextBox1.Text = "I am modal.";
-                Form2.Downpix = 400;
+                form2.TextBox1.Text = "I am modal.";
+                form2.Downpix = 400;
                 // ShowDialog blocks until Form2 closes, so its text must be set beforehand.
-                Form2.ShowDialog();
+                form2.ShowDialog();
                 // A closed modal form is only hidden, so it is disposed here.
-                Form2.Dispose();
+                form2.Dispose();
             }
             else if (Interaction.MsgBox("OK, I am opening Form2 as a Modeless form.", MsgBoxStyle.OkCancel) == MsgBoxResult.Ok)
             {
-                Form2.Downpix = 200;
+                form2.Downpix = 200;
                 // Show returns at once, so setting the text afterwards still updates the open
                 // window.
-                Form2.Show();
-                Form2.TextBox1.Text = "I am modeless.";
+                form2.Show();
+                form2.TextBox1.Text = "I am modeless.";
             }
         }
     }
